@@ -1,0 +1,4 @@
+Imports System.Web.HttpUtility
+Imports System.Web
+Class readermodule
+End Class
