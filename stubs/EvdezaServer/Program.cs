@@ -3,12 +3,15 @@
 // One HttpListener on http://127.0.0.1:PORT/ answers all four base URLs; set the plugin's registry values accountsurl,
 // docsserver, sheetserver and writerserver to that URL (with the trailing "/"). The paths of the four services differ,
 // except "api/private/xml/share/<id>", which is answered in the sheet shape (R4) or the writer shape (R5) by the stored
-// serviceType of the document (zohosheet / zw). Request and reply shapes: shared/catalogue-vb.txt section 5, R1..R20.
+// serviceType of the document (zohosheet / zw). Requests R1..R20 and their reply shapes are those the plugin sends and
+// parses (commonmodule.vb, sheetmodule.vb, writermodule.vb, AddinModule.*.vb); values arrive raw, not URL-encoded.
 //
 // Usage: EvdezaServer [--port N] [--data DIR] [seed options...]   (defaults: port 8790, data ./evdeza-data)
 //   --user name:password                      add or update a user (repeatable)
 //   --doc owner:folderid:servicetype:file     import a local file as a new document (upload | zohosheet | zw), as the
-//                                             web site would create one; prints "doc <id> <name>"
+//                                             web site would create one (sheet and writer documents are named
+//                                             without the extension, which the plugin appends); adds a new document
+//                                             on every start; prints "doc <id> <name>"
 //   --share owner:doc:touser:permission       share the owner's document (id or name) with touser; permission is
 //                                             readonly, readwrite or coowner; touser may be an e-mail address
 //   --readonly owner:doc                      mark a document read-only (every save is refused as read-only)
@@ -33,6 +36,7 @@ using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml.Linq;
+using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 
 namespace EvdezaServer
@@ -66,7 +70,7 @@ namespace EvdezaServer
 			{
 				foreach (var s in seeds) Seed(s[0], s[1]);
 			}
-			catch (Exception ex) { return Usage(s0: ex.Message); }
+			catch (Exception ex) { return Usage(ex.Message); }
 			var listener = new HttpListener();
 			listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
 			listener.Start();
@@ -79,9 +83,9 @@ namespace EvdezaServer
 			}
 		}
 
-		static int Usage(string s0)
+		static int Usage(string message)
 		{
-			Console.Error.WriteLine(s0 + "\nusage: EvdezaServer [--port N] [--data DIR] [--user name:password] [--doc owner:folderid:servicetype:file] [--share owner:doc:touser:permission] [--readonly owner:doc] [--checkout owner:doc:byuser]");
+			Console.Error.WriteLine(message + "\nusage: EvdezaServer [--port N] [--data DIR] [--user name:password] [--doc owner:folderid:servicetype:file] [--share owner:doc:touser:permission] [--readonly owner:doc] [--checkout owner:doc:byuser]");
 			return 2;
 		}
 
@@ -102,7 +106,7 @@ namespace EvdezaServer
 					break;
 				case "--doc":
 					p = v.Split(new[] { ':' }, 4);
-					if (p.Length < 4 || !Users().ContainsKey(p[0])) throw new Exception("bad --doc " + v);
+					if (p.Length < 4 || !Users().ContainsKey(p[0]) || !new[] { "upload", "zohosheet", "zw" }.Contains(p[2])) throw new Exception("bad --doc " + v);
 					string docName = p[2] == "upload" ? Path.GetFileName(p[3]) : Path.GetFileNameWithoutExtension(p[3]);
 					string dir = NewDoc(p[0], p[1], docName, p[2], File.ReadAllBytes(p[3]));
 					Console.WriteLine("doc " + Path.GetFileName(dir) + " " + docName);
@@ -359,7 +363,7 @@ namespace EvdezaServer
 					var to = shares.Where(s => s[2] == perm.ToLowerInvariant()).Select(s => s[1]).ToList();
 					result[perm] = new JObject { ["sharedEmails"] = string.Join(",", to.Where(t => t.Contains('@'))), ["sharedUsers"] = string.Join(",", to.Where(t => !t.Contains('@'))) };
 				}
-				return new JObject { ["response"] = new JObject { ["result"] = result } }.ToString();
+				return new JObject { ["response"] = new JObject { ["result"] = result } }.ToString(Formatting.None);
 			}
 			if (p == "api/private/json/cancelsharing" || p.StartsWith("api/private/xml/cancelsharing/"))
 			{
@@ -397,7 +401,7 @@ namespace EvdezaServer
 				// R14: newest first.
 				type = "application/json";
 				var list = new JArray(Versions(Doc(Get(query, "docid"), me)).Select(v => new JObject { ["VERSION"] = v }));
-				return new JObject { ["VERSION_INFO"] = list }.ToString();
+				return new JObject { ["VERSION_INFO"] = list }.ToString(Formatting.None);
 			}
 			if (p.StartsWith("api/private/xml/documentpermission/"))
 				return Xml(new XElement("WritePermission", CanWrite(me, Doc(id, me)) ? "true" : "false")); // R15
