@@ -1,0 +1,3 @@
+Public Class OBDELIXExcelTaskPane2
+
+End Class

@@ -1,0 +1,3 @@
+Public Class OBDELIXPowerPointTaskPane1
+
+End Class

@@ -1,0 +1,3 @@
+Public Class OBDELIXWordTaskPane1
+
+End Class

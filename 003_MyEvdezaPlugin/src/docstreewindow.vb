@@ -1,0 +1,3 @@
+Public Class docstreewindow
+
+End Class

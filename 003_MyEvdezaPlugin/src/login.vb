@@ -1,0 +1,3 @@
+Public Class login
+
+End Class

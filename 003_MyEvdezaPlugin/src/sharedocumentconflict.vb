@@ -1,0 +1,3 @@
+Public Class sharedocumentconflict
+
+End Class

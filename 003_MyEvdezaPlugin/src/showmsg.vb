@@ -1,0 +1,3 @@
+Public Class showmsg
+
+End Class
