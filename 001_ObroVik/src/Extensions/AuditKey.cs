@@ -1,0 +1,8 @@
+namespace ObroVik.Extensions
+{
+	internal struct AuditKey
+	{
+		public bool EnableAction;
+		public AuditKeyState State;
+	}
+}
