@@ -86,6 +86,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Labellogout.Name = "Labellogout"
         Me.Labellogout.TabIndex = 0
         Me.Labellogout.Text = "Sign Out"
+        Me.Labellogout.Visible = False
         '
         'Labelproxysettings
         '
@@ -182,6 +183,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Panelworkbookinfo.Name = "Panelworkbookinfo"
         Me.Panelworkbookinfo.Size = New System.Drawing.Size(280, 110)
         Me.Panelworkbookinfo.TabIndex = 10
+        Me.Panelworkbookinfo.Visible = False
         '
         'labelwbookinfo
         '
@@ -258,6 +260,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(280, 28)
         Me.Panel1.TabIndex = 19
+        Me.Panel1.Visible = False
         '
         'Panelshareinfo
         '
@@ -266,6 +269,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Panelshareinfo.Name = "Panelshareinfo"
         Me.Panelshareinfo.Size = New System.Drawing.Size(280, 150)
         Me.Panelshareinfo.TabIndex = 20
+        Me.Panelshareinfo.Visible = False
         '
         'DataGridView1
         '
@@ -331,6 +335,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Panelrecentdoc.Name = "Panelrecentdoc"
         Me.Panelrecentdoc.Size = New System.Drawing.Size(280, 150)
         Me.Panelrecentdoc.TabIndex = 22
+        Me.Panelrecentdoc.Visible = False
         '
         'Labelrecentdoc
         '
@@ -400,6 +405,7 @@ Partial Class OBDELIXExcelTaskPane2
         Me.Panelbigrecent.Name = "Panelbigrecent"
         Me.Panelbigrecent.Size = New System.Drawing.Size(280, 444)
         Me.Panelbigrecent.TabIndex = 26
+        Me.Panelbigrecent.Visible = False
         '
         'Labelbigrecent
         '

@@ -81,6 +81,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Labellogout.Name = "Labellogout"
         Me.Labellogout.TabIndex = 0
         Me.Labellogout.Text = "Sign Out"
+        Me.Labellogout.Visible = False
         '
         'Labelproxysettings
         '
@@ -174,6 +175,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Panelworkbookinfo.Name = "Panelworkbookinfo"
         Me.Panelworkbookinfo.Size = New System.Drawing.Size(280, 110)
         Me.Panelworkbookinfo.TabIndex = 10
+        Me.Panelworkbookinfo.Visible = False
         '
         'labelwbookinfo
         '
@@ -222,6 +224,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(280, 28)
         Me.Panel1.TabIndex = 16
+        Me.Panel1.Visible = False
         '
         'Panelshareinfo
         '
@@ -230,6 +233,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Panelshareinfo.Name = "Panelshareinfo"
         Me.Panelshareinfo.Size = New System.Drawing.Size(280, 150)
         Me.Panelshareinfo.TabIndex = 17
+        Me.Panelshareinfo.Visible = False
         '
         'DataGridView1
         '
@@ -294,6 +298,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Panelrecentdoc.Name = "Panelrecentdoc"
         Me.Panelrecentdoc.Size = New System.Drawing.Size(280, 150)
         Me.Panelrecentdoc.TabIndex = 19
+        Me.Panelrecentdoc.Visible = False
         '
         'Labelrecentdoc
         '
@@ -354,6 +359,7 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.Panelbigrecent.Name = "Panelbigrecent"
         Me.Panelbigrecent.Size = New System.Drawing.Size(280, 444)
         Me.Panelbigrecent.TabIndex = 22
+        Me.Panelbigrecent.Visible = False
         '
         'Labelbigrecent
         '

@@ -87,6 +87,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Labellogout.Name = "Labellogout"
         Me.Labellogout.TabIndex = 0
         Me.Labellogout.Text = "Sign Out"
+        Me.Labellogout.Visible = False
         '
         'Labelproxysettings
         '
@@ -182,6 +183,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Panelworkbookinfo.Name = "Panelworkbookinfo"
         Me.Panelworkbookinfo.Size = New System.Drawing.Size(280, 110)
         Me.Panelworkbookinfo.TabIndex = 10
+        Me.Panelworkbookinfo.Visible = False
         '
         'labelwbookinfo
         '
@@ -250,6 +252,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(280, 28)
         Me.Panel1.TabIndex = 18
+        Me.Panel1.Visible = False
         '
         'Labelinviteusertop
         '
@@ -269,6 +272,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Panelshareinfo.Name = "Panelshareinfo"
         Me.Panelshareinfo.Size = New System.Drawing.Size(280, 150)
         Me.Panelshareinfo.TabIndex = 20
+        Me.Panelshareinfo.Visible = False
         '
         'Labelshareinfo
         '
@@ -343,6 +347,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Panelrecentdoc.Name = "Panelrecentdoc"
         Me.Panelrecentdoc.Size = New System.Drawing.Size(280, 150)
         Me.Panelrecentdoc.TabIndex = 23
+        Me.Panelrecentdoc.Visible = False
         '
         'Labelrecentdoc
         '
@@ -412,6 +417,7 @@ Partial Class OBDELIXWordTaskPane1
         Me.Panelbigrecent.Name = "Panelbigrecent"
         Me.Panelbigrecent.Size = New System.Drawing.Size(280, 444)
         Me.Panelbigrecent.TabIndex = 27
+        Me.Panelbigrecent.Visible = False
         '
         'Labelbigrecent
         '
