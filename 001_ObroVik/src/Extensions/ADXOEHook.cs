@@ -79,15 +79,15 @@ namespace ObroVik.Extensions
 			}
             set
             {
-                if (value != fHookAlreadyExists)
+                if (oeHook_Atom > 0)
                 {
-                    // Only clearing is acted on: the atom is deleted so a later instance can take
-                    // over.
+                    // Only the owner's clearing is acted on: its atom is deleted so a later
+                    // instance can take over.
                     if (value == false)
                     {                        
                         oeHook_Atom = WindowsAPI.FindAtom(oeHook_Atom_Name);
                         if (oeHook_Atom > 0)
-                            WindowsAPI.DeleteAtom(oeHook_Atom);
+                            oeHook_Atom = WindowsAPI.DeleteAtom(oeHook_Atom);
                         fHookAlreadyExists = false;
                     }
                 }

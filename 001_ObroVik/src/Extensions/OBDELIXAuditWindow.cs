@@ -105,7 +105,7 @@ namespace ObroVik.Extensions
 			if(itemPath == fClassPath)
 			{
 				// "v" of WS_VISIBLE
-				int dwStyle = (int)WindowsAPI.GetWindowLongCheckUnicode(fHandle, WindowsAPI.GWL_STYLE);
+				int dwStyle = (int)WindowsAPI.GetWindowLongCheckUnicode(handle, WindowsAPI.GWL_STYLE);
 				bool visible = (dwStyle & WindowsAPI.idWS_VISIBLE) > 0;
 				
 				if(handle != Handle)
