@@ -76,6 +76,14 @@ namespace Microsoft.Office.Core
 			OnQuit();
 		}
 
+		/// <summary>Opens a file given at start, in place of the new empty document, as Office does.</summary>
+		public void OpenInPlaceOfNew(string fileName)
+		{
+			List<OfficeDocument> untitled = Open.FindAll(d => d.Path.Length == 0);
+			OpenDocument(fileName);
+			foreach (OfficeDocument d in untitled) d.Close();
+		}
+
 		protected virtual void OnStartup() { }
 		protected virtual void OnQuit() { }
 		internal abstract void OnWindowActivate(OfficeDocument doc);

@@ -55,7 +55,7 @@ namespace Microsoft.Office.Core
 						string tip = Attr(b, "screentip");
 						if (tip != null) new ToolTip().SetToolTip(button, tip);
 						XmlElement element = b;
-						button.Click += (s, e) => Callback(Attr(element, "onAction"), Context(element), false);
+						button.Click += (s, e) => Callback(Attr(element, "onAction"), Context(element));
 						buttons.Controls.Add(button);
 						Track(b, button);
 					}
