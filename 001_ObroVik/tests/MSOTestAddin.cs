@@ -35,6 +35,9 @@ namespace ObroVik.Tests
 			Group = new OBDELIXRibbonGroup(components) { Id = "msoTestGroup", Caption = "Documents" };
 			Open = new OBDELIXRibbonButton(components) { Id = "msoTestOpen", Caption = "Open", ImageMso = "FileOpen", Size = OBDELIXRibbonXControlSize.Large };
 			Save = new OBDELIXRibbonButton(components) { Id = "msoTestSave", Caption = "Save", Enabled = false };
+			foreach (OBDELIXRibbonControlBase c in new OBDELIXRibbonControlBase[] { Tab, Group, Open, Save }) {
+				c.Ribbons = OBDELIXRibbons.WordDocument | OBDELIXRibbons.ExcelWorkbook | OBDELIXRibbons.PowerPointPresentation;
+			}
 			Tab.Controls.Add(Group);
 			Group.Controls.Add(Open);
 			Group.Controls.Add(Save);

@@ -193,7 +193,10 @@ namespace ObroVik.MSO
 			if (currentInstance == this) currentInstance = null;
 		}
 
-		/// <summary>The customUI XML of the module's ribbon tabs; the callbacks are the OBDELIXRibbon_ methods below.</summary>
+		/// <summary>
+		/// The customUI XML of the module's ribbon tabs and their controls shown on the host's ribbon; the callbacks
+		/// are the OBDELIXRibbon_ methods below.
+		/// </summary>
 		public string GetCustomUI(string RibbonID)
 		{
 			StringBuilder sb = new StringBuilder();
@@ -205,13 +208,23 @@ namespace ObroVik.MSO
 				w.WriteStartElement("tabs", ns);
 				foreach (IComponent c in Components()) {
 					OBDELIXRibbonTab tab = c as OBDELIXRibbonTab;
-					if (tab != null) tab.WriteXml(w, ns);
+					if (tab != null && (tab.Ribbons & HostRibbon) != 0) tab.WriteXml(w, ns, HostRibbon);
 				}
 				w.WriteEndElement();
 				w.WriteEndElement();
 				w.WriteEndElement();
 			}
 			return sb.ToString();
+		}
+
+		private OBDELIXRibbons HostRibbon {
+			get {
+				switch (HostType) {
+					case OBDELIXOfficeHostApp.ohaWord: return OBDELIXRibbons.WordDocument;
+					case OBDELIXOfficeHostApp.ohaExcel: return OBDELIXRibbons.ExcelWorkbook;
+					default: return OBDELIXRibbons.PowerPointPresentation;
+				}
+			}
 		}
 
 		private OBDELIXRibbonControlBase FindRibbonControl(string id)

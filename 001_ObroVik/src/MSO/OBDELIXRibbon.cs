@@ -85,7 +85,7 @@ namespace ObroVik.MSO
 			Module = null;
 		}
 
-		internal abstract void WriteXml(XmlWriter w, string ns);
+		internal abstract void WriteXml(XmlWriter w, string ns, OBDELIXRibbons ribbon);
 
 		protected void WriteCommon(XmlWriter w)
 		{
@@ -93,9 +93,11 @@ namespace ObroVik.MSO
 			if (!string.IsNullOrEmpty(ScreenTip)) w.WriteAttributeString("screentip", ScreenTip);
 		}
 
-		protected void WriteChildren(XmlWriter w, string ns)
+		protected void WriteChildren(XmlWriter w, string ns, OBDELIXRibbons ribbon)
 		{
-			foreach (OBDELIXRibbonControlBase c in Controls) c.WriteXml(w, ns);
+			foreach (OBDELIXRibbonControlBase c in Controls) {
+				if ((c.Ribbons & ribbon) != 0) c.WriteXml(w, ns, ribbon);
+			}
 		}
 	}
 
@@ -104,12 +106,12 @@ namespace ObroVik.MSO
 		public OBDELIXRibbonTab() { }
 		public OBDELIXRibbonTab(IContainer container) : base(container) { }
 
-		internal override void WriteXml(XmlWriter w, string ns)
+		internal override void WriteXml(XmlWriter w, string ns, OBDELIXRibbons ribbon)
 		{
 			w.WriteStartElement("tab", ns);
 			WriteCommon(w);
 			w.WriteAttributeString("label", Caption);
-			WriteChildren(w, ns);
+			WriteChildren(w, ns, ribbon);
 			w.WriteEndElement();
 		}
 	}
@@ -119,12 +121,12 @@ namespace ObroVik.MSO
 		public OBDELIXRibbonGroup() { }
 		public OBDELIXRibbonGroup(IContainer container) : base(container) { }
 
-		internal override void WriteXml(XmlWriter w, string ns)
+		internal override void WriteXml(XmlWriter w, string ns, OBDELIXRibbons ribbon)
 		{
 			w.WriteStartElement("group", ns);
 			WriteCommon(w);
 			w.WriteAttributeString("label", Caption);
-			WriteChildren(w, ns);
+			WriteChildren(w, ns, ribbon);
 			w.WriteEndElement();
 		}
 	}
@@ -159,7 +161,7 @@ namespace ObroVik.MSO
 			if (h != null) h(this, new OBDELIXRibbonControl(control), pressed);
 		}
 
-		internal override void WriteXml(XmlWriter w, string ns)
+		internal override void WriteXml(XmlWriter w, string ns, OBDELIXRibbons ribbon)
 		{
 			w.WriteStartElement("button", ns);
 			WriteCommon(w);
