@@ -23,7 +23,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 		string Version { get; }
 	}
 
-	public class Application : OfficeApplication, _Application
+	public partial class Application : OfficeApplication, _Application
 	{
 		public Application() : base("PowerPoint.Application", "PPTFrameClass", "MDIClient", "Microsoft PowerPoint")
 		{
@@ -74,7 +74,7 @@ namespace Microsoft.Office.Interop.PowerPoint
 		internal DocumentWindow Window { get; private set; }
 	}
 
-	public class DocumentWindow
+	public partial class DocumentWindow
 	{
 		internal DocumentWindow(Presentation pres)
 		{
