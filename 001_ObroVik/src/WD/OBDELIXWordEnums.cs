@@ -32,23 +32,18 @@ namespace ObroVik.WD {
 		Standard = 1
 	}
 
+	/// <summary>
+	/// The state of the region a pane is embedded in; the values cast to and from the framework's
+	/// internal region state.
+	/// </summary>
 	public enum OBDELIXRegionState {
-		Normal = 0,
-		Minimized = 1,
-		Hidden = 2
+		Hidden = 1,
+		Minimized = 2,
+		Normal = 3
 	}
 
 	public enum OBDELIXRegionBorderStyle {
 		None = 0,
 		FixedSingle = 1
-	}
-
-	public enum OBDELIXWordVersion {
-		vUnknown = 0,
-		v2000 = 9,
-		v2002 = 10,
-		v2003 = 11,
-		v2007 = 12,
-		v2010 = 14
 	}
 }

@@ -114,8 +114,8 @@ namespace ObroVik.WD {
 		/// <summary>
 		/// vUnknown until the add-in has initialised in Word.
 		/// </summary>
-		internal OBDELIXWordVersion WordVersion {
-			get { return wordApplication != null ? wordApplication.WordVersion : OBDELIXWordVersion.vUnknown; }
+		internal OBDELIXHostVersion WordVersion {
+			get { return wordApplication != null ? wordApplication.WordVersion : OBDELIXHostVersion.vUnknown; }
 		}
 
 		internal static OBDELIXWordAllowedDropPositions ConvertPositionToAllowedDropPosition(OBDELIXWordTaskPanePosition Position) {
@@ -223,7 +223,7 @@ namespace ObroVik.WD {
 					if (form == null) {
 						form = CreateTaskPaneInstance(Item, ContextArgs.HostHandle);
 					}
-					if (!form.Visible && !form.IsHiddenByDeveloper) {
+					if (!form.Visible && !form.IsHiddenByDeveloper && !form.Injected) {
 						form.ObdelixWdShow(property, true);
 					}
 				}

@@ -1,5 +1,6 @@
 using System;
 using System.Reflection;
+using ObroVik.Extensions;
 
 namespace ObroVik.WD {
 	/// <summary>
@@ -21,14 +22,14 @@ namespace ObroVik.WD {
 		/// The major number of Application.Version ("14.0" gives v2010); vUnknown when it cannot
 		/// be read.
 		/// </summary>
-		internal OBDELIXWordVersion WordVersion {
+		internal OBDELIXHostVersion WordVersion {
 			get {
 				try {
 					string version = Convert.ToString(GetProperty(application, "Version"));
-					return (OBDELIXWordVersion)new Version(version).Major;
+					return (OBDELIXHostVersion)new Version(version).Major;
 				}
 				catch (Exception) {
-					return OBDELIXWordVersion.vUnknown;
+					return OBDELIXHostVersion.vUnknown;
 				}
 			}
 		}

@@ -1,0 +1,34 @@
+using System;
+
+namespace ObroVik.XL {
+	/// <summary>
+	/// The side of the Excel window a pane is embedded at. OfficeMsoCTPDockPositionLeft is the
+	/// name the designer writes for Left and has the same value.
+	/// </summary>
+	public enum OBDELIXExcelTaskPanePosition {
+		Left = 0,
+		Top = 1,
+		Right = 2,
+		Bottom = 3,
+		Unknown = 4,
+		OfficeMsoCTPDockPositionLeft = Left
+	}
+
+	/// <summary>
+	/// Flags of the sides a pane may be dragged to; Unknown (0) allows none.
+	/// </summary>
+	[Flags]
+	public enum OBDELIXExcelAllowedDropPositions {
+		Unknown = 0,
+		Left = 1,
+		Top = 2,
+		Right = 4,
+		Bottom = 8,
+		ExcelMsoDockLeft = Left
+	}
+
+	public enum OBDELIXExcelSplitter {
+		None = 0,
+		Standard = 1
+	}
+}
