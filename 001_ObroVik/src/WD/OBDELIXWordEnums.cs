@@ -6,11 +6,11 @@ namespace ObroVik.WD {
 	/// designer writes for Left and has the same value.
 	/// </summary>
 	public enum OBDELIXWordTaskPanePosition {
+		Unknown = -1,
 		Left = 0,
 		Top = 1,
 		Right = 2,
 		Bottom = 3,
-		Unknown = 4,
 		MsoCTPDockPositionLeft = Left
 	}
 

@@ -3,14 +3,15 @@ using System;
 namespace ObroVik.XL {
 	/// <summary>
 	/// The side of the Excel window a pane is embedded at. OfficeMsoCTPDockPositionLeft is the
-	/// name the designer writes for Left and has the same value.
+	/// name the designer writes for Left and has the same value. The values are those of
+	/// OBDELIXWindowLayout.
 	/// </summary>
 	public enum OBDELIXExcelTaskPanePosition {
+		Unknown = -1,
 		Left = 0,
 		Top = 1,
 		Right = 2,
 		Bottom = 3,
-		Unknown = 4,
 		OfficeMsoCTPDockPositionLeft = Left
 	}
 
