@@ -1,3 +1,14 @@
 Public Class OBDELIXWordTaskPane1
 
+    ''' <summary>
+    ''' A click on a row of the recent lists opens that document (docid = column 2, servicetype =
+    ''' column 3).
+    ''' </summary>
+    Private Sub recentgrid_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView2.CellClick, DataGridView3.CellClick
+        If e.RowIndex >= 0 Then
+            Dim recentrow As System.Windows.Forms.DataGridViewRow = CType(sender, System.Windows.Forms.DataGridView).Rows(e.RowIndex)
+            openlinedocument(CStr(recentrow.Cells(2).Value), CStr(recentrow.Cells(3).Value))
+        End If
+    End Sub
+
 End Class
