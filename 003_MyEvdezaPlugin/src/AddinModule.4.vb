@@ -390,6 +390,7 @@ Partial Public Class AddinModule
                     Dim reader4 As New StreamReader(response4.GetResponseStream)
 
                     Dim strsharedetails As String = reader4.ReadToEnd
+                    response4.Close()
 
                     ' The module-level xmldom is replaced by the server response, so after this
                     ' point it no longer holds the workbook map. XmlResolver = Nothing stops
@@ -603,6 +604,7 @@ Partial Public Class AddinModule
 
                     chkstromailid = ""
                     Dim responseX As String = reader.ReadToEnd
+                    response.Close()
                     Try
                         ' The top-level JSON value must be an object for this cast to succeed. Any
                         ' missing key along the response/result/... chain below ends in an

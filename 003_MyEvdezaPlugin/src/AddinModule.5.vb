@@ -284,6 +284,7 @@ Partial Public Class AddinModule
                         Dim myWebResponse As HttpWebResponse = myWebRequest.GetResponse()
                         Dim responseStream As IO.StreamReader = New IO.StreamReader(myWebResponse.GetResponseStream())
                         Dim respdata As String = responseStream.ReadToEnd()
+                        myWebResponse.Close()
 
                         ' The shared xmldom field is replaced with the response, so after this
                         ' call it no longer holds the mapping file.
@@ -454,6 +455,7 @@ Partial Public Class AddinModule
                         Dim myWebResponse2 As HttpWebResponse = myWebRequest2.GetResponse()
                         Dim responseStream2 As IO.StreamReader = New IO.StreamReader(myWebResponse2.GetResponseStream())
                         Dim respdata2 As String = responseStream2.ReadToEnd()
+                        myWebResponse2.Close()
                         ' As in the other fetch branch, firstoccurrence is always False here, so
                         ' the workbook entry is always created before parsing.
                         If Not firstoccurrence Then

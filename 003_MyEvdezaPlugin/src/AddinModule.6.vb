@@ -201,6 +201,7 @@ Partial Public Class AddinModule
                 sr = New System.IO.StreamReader(response_login.GetResponseStream())
 
                 returndata = sr.ReadToEnd()
+                response_login.Close()
 
 
                 ' Local sign-out state is reset only when the server returns a non-empty body. An

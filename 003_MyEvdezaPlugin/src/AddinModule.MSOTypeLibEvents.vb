@@ -291,6 +291,7 @@ Partial Public Class AddinModule
                         responsev4sharedetails = DirectCast(requestv4sharedetails.GetResponse(), HttpWebResponse)
                         readStreamsharedetails = New StreamReader(responsev4sharedetails.GetResponseStream)
                         strResponsesharedetails = readStreamsharedetails.ReadToEnd()
+                        responsev4sharedetails.Close()
 
                         If fins = False Then
                             ' The cache element is appended in memory before the JSON is parsed.

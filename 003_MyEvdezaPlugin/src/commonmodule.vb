@@ -181,6 +181,7 @@ Module commonmodule
             accountsresponse = DirectCast(accountsrequest.GetResponse(), HttpWebResponse)
             Dim sr As StreamReader = New StreamReader(accountsresponse.GetResponseStream)
             strresponse = sr.ReadToEnd()
+            accountsresponse.Close()
             Dim ResponceParams As New NameValueCollection()
             Dim strReader As New System.IO.StringReader(strresponse)
             While True
@@ -1316,6 +1317,7 @@ Module commonmodule
                         getstreamresponse = getresponse.GetResponseStream
                         getstreamReader = New StreamReader(getstreamresponse)
                         doc = getstreamReader.ReadToEnd()
+                        getresponse.Close()
                         sidedocumentstring = doc
                         xmldom = New XmlDocument
                         xmldom.LoadXml(doc)
@@ -1381,6 +1383,7 @@ Module commonmodule
                             getstreamresponse = getresponse.GetResponseStream
                             getstreamReader = New StreamReader(getstreamresponse)
                             doc = getstreamReader.ReadToEnd()
+                            getresponse.Close()
                             sidedocumentstring = doc
                         End If
                     End If
@@ -1426,6 +1429,7 @@ Module commonmodule
                         getstreamresponse = getresponse.GetResponseStream
                         getstreamReader = New StreamReader(getstreamresponse)
                         doc = getstreamReader.ReadToEnd()
+                        getresponse.Close()
                         sidedocumentstring = doc
                     End If
                 End If
@@ -1457,6 +1461,7 @@ Module commonmodule
                     getstreamresponse = getresponse.GetResponseStream
                     getstreamReader = New StreamReader(getstreamresponse)
                     doc = getstreamReader.ReadToEnd()
+                    getresponse.Close()
                     sidedocumentstring = doc
                 End If
                 If Not File.Exists(oslogusername & "wblist.xml") Then
@@ -1556,6 +1561,7 @@ Module commonmodule
                 getstreamresponse = getresponse.GetResponseStream
                 getstreamReader = New StreamReader(getstreamresponse)
                 doc = getstreamReader.ReadToEnd()
+                getresponse.Close()
                 sidedocumentstring = doc
                 xmldom = New XmlDocument
                 xmldom.LoadXml(doc)
@@ -1621,6 +1627,7 @@ Module commonmodule
                     getstreamresponse = getresponse.GetResponseStream
                     getstreamReader = New StreamReader(getstreamresponse)
                     doc = getstreamReader.ReadToEnd()
+                    getresponse.Close()
                     sidedocumentstring = doc
                 End If
             End If
@@ -1653,6 +1660,7 @@ Module commonmodule
                 getstreamresponse = getresponse.GetResponseStream
                 getstreamReader = New StreamReader(getstreamresponse)
                 doc = getstreamReader.ReadToEnd()
+                getresponse.Close()
                 sidedocumentstring = doc
             End If
             If Not File.Exists(oslogusername & "doclist.xml") Then
@@ -1764,6 +1772,7 @@ Module commonmodule
             getstreamresponse = getresponse.GetResponseStream
             getstreamReader = New StreamReader(getstreamresponse)
             ErrorText = getstreamReader.ReadToEnd()
+            getresponse.Close()
             cancelsharingdocs = True
         Catch ex As Exception
             cancelsharingdocs = False
@@ -2231,6 +2240,7 @@ Module commonmodule
                     getstreamresponse = getresponse.GetResponseStream
                     getstreamReader = New StreamReader(getstreamresponse)
                     doc = getstreamReader.ReadToEnd()
+                    getresponse.Close()
                     sidedocumentstring = doc
                     xmldom = New XmlDocument
                     xmldom.LoadXml(doc)
@@ -2296,6 +2306,7 @@ Module commonmodule
                         getstreamresponse = getresponse.GetResponseStream
                         getstreamReader = New StreamReader(getstreamresponse)
                         doc = getstreamReader.ReadToEnd()
+                        getresponse.Close()
                         sidedocumentstring = doc
                     End If
                 End If
@@ -2327,6 +2338,7 @@ Module commonmodule
                     getstreamresponse = getresponse.GetResponseStream
                     getstreamReader = New StreamReader(getstreamresponse)
                     doc = getstreamReader.ReadToEnd()
+                    getresponse.Close()
                     sidedocumentstring = doc
                 End If
                 If Not File.Exists(oslogusername & "presentlist.xml") Then

@@ -1261,6 +1261,7 @@ Module writermodule
         Dim getversionstream As StreamReader = New StreamReader(getversionres.GetResponseStream())
 
         Dim updatedocmessage As String = getversionstream.ReadToEnd()
+        getversionres.Close()
 
         If StrComp(servicetype, "upload", CompareMethod.Text) = 0 Then
 
@@ -1376,6 +1377,7 @@ Module writermodule
       Dim getpermissionstream As StreamReader = New StreamReader(getpermissionresponse.GetResponseStream())
 
       Dim updatedocmessage As String = getpermissionstream.ReadToEnd()
+      getpermissionresponse.Close()
       commonmodule.xmldom.LoadXml(updatedocmessage)
 
       commonmodule.xmlelem = commonmodule.xmldom.DocumentElement
