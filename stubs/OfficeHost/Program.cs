@@ -22,6 +22,29 @@ namespace OfficeHost
 	public static class Program
 	{
 		static readonly Dictionary<OfficeApplication, List<object>> loaded = new Dictionary<OfficeApplication, List<object>>();
+		static readonly List<string> addinFolders = new List<string>();
+
+		static Program()
+		{
+			AppDomain.CurrentDomain.AssemblyResolve += ResolveFromAddinFolders;
+		}
+
+		/// <summary>Finds an add-in's dependencies beside it (the folder of its CodeBase), as Office's loading does.</summary>
+		static Assembly ResolveFromAddinFolders(object sender, ResolveEventArgs e)
+		{
+			string file = new AssemblyName(e.Name).Name + ".dll";
+			foreach (string folder in addinFolders.ToArray()) {
+				if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
+			}
+			return null;
+		}
+
+		static Assembly LoadAddinAssembly(string path)
+		{
+			Assembly asm = Assembly.LoadFrom(path);
+			if (!addinFolders.Contains(Path.GetDirectoryName(path))) addinFolders.Add(Path.GetDirectoryName(path));
+			return asm;
+		}
 
 		[STAThread]
 		public static int Main(string[] args)
@@ -165,7 +188,7 @@ namespace OfficeHost
 			}
 			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(@"CLSID\" + clsid + @"\InprocServer32")) {
 				if (k == null) throw new COMException("Class " + clsid + " is not registered.", unchecked((int)0x80040154));
-				Assembly asm = Assembly.LoadFrom(new Uri((string)k.GetValue("CodeBase")).LocalPath);
+				Assembly asm = LoadAddinAssembly(new Uri((string)k.GetValue("CodeBase")).LocalPath);
 				Type t = asm.GetType((string)k.GetValue("Class"), true);
 				return Activator.CreateInstance(t);
 			}
@@ -201,7 +224,7 @@ namespace OfficeHost
 
 		public static void RegisterAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
 			foreach (Type t in ComClasses(asm)) {
 				string progId = Marshal.GenerateProgIdForType(t);
 				string clsid = "{" + Marshal.GenerateGuidForType(t).ToString().ToUpperInvariant() + "}";
@@ -227,7 +250,7 @@ namespace OfficeHost
 
 		public static void UnregisterAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
 			foreach (Type t in ComClasses(asm)) {
 				CallRegistrationFunctions(t, typeof(ComUnregisterFunctionAttribute));
 				Registry.ClassesRoot.DeleteSubKeyTree(Marshal.GenerateProgIdForType(t), false);
