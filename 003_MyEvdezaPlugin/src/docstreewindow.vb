@@ -67,6 +67,9 @@ Public Class docstreewindow
                     Dim parentnode As TreeNode = myfolders
                     Dim doctype As String = "mydocs"
                     If Not (docelem.SelectSingleNode("authorId") Is Nothing) Then
+                        If Not hostopens(docname, servicetype) Then
+                            Continue For
+                        End If
                         If sharednode Is Nothing Then
                             sharednode = TreeView1.Nodes.Add("", "Shared to me")
                         End If
