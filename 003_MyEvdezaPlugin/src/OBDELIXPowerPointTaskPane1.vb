@@ -1,6 +1,11 @@
 Public Class OBDELIXPowerPointTaskPane1
 
+    ''' <summary>
+    ''' The login panel's Sign In; the add-in's pane variable is this pane, which loginaccounts and
+    ''' the refresh drive.
+    ''' </summary>
     Private Sub Buttonsignin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Buttonsignin.Click
+        powercustompanewindow = Me
         signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
     End Sub
 
@@ -10,6 +15,7 @@ Public Class OBDELIXPowerPointTaskPane1
     End Sub
 
     Private Sub Labellogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labellogout.Click
+        powercustompanewindow = Me
         sidelogoutroutine()
     End Sub
 

@@ -1,6 +1,11 @@
 Public Class OBDELIXWordTaskPane1
 
+    ''' <summary>
+    ''' The login panel's Sign In; the add-in's pane variable is this pane, which loginaccounts and
+    ''' the refresh drive.
+    ''' </summary>
     Private Sub Buttonsignin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Buttonsignin.Click
+        wordcustompanewindow = Me
         signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
     End Sub
 
@@ -10,6 +15,7 @@ Public Class OBDELIXWordTaskPane1
     End Sub
 
     Private Sub Labellogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labellogout.Click
+        wordcustompanewindow = Me
         sidelogoutroutine()
     End Sub
 

@@ -2,14 +2,14 @@ Module loginmodule
 
     ''' <summary>
     ''' Sign-in from the ribbon, the command bar and the WindowActivate handlers. The credentials
-    ''' that loginaccounts stored in the current host's key are tried first; without them, or when
-    ''' they fail, the login dialog asks for them.
+    ''' that loginaccounts stored in the current host's key are tried first. Without them the side
+    ''' pane's login panel asks for them: the pane is shown now, or by its manager when the window
+    ''' activates. Only a host that makes no pane (its item disabled) gets the login dialog.
     ''' </summary>
     Public Sub sideloginroutine()
         Dim sPath As String = hostregpath()
         Dim storedname As String = get_regkey(sPath, "zohousername")
         Dim storedpass As String = get_regkey(sPath, "zohopassword")
-        sidepaneinstance()
         If storedname <> "" And storedpass <> "" Then
             decryptname = encryclass.Decrypt(storedname, "USER_PASSPHRASE", "USER_SALT", "SHA1", 3, "<init-vector-16>", 256)
             decryptpass = encryclass.Decrypt(storedpass, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
@@ -30,8 +30,17 @@ Module loginmodule
                 Exit Sub
             End If
         End If
-        Dim objlogin As New login
-        objlogin.ShowDialog()
+        Dim objaddin As AddinModule = ObroVik.MSO.OBDELIXAddinModule.CurrentInstance
+        Dim objpane As Object = sidepaneinstance()
+        If Not objpane Is Nothing Then
+            objpane.Visible = True
+            objpane.Activate()
+            sidecontrolroutine(objaddin)
+            objpane.TextBoxusername.Focus()
+        ElseIf Not panesenabled(objaddin) Then
+            Dim objlogin As New login
+            objlogin.ShowDialog()
+        End If
     End Sub
 
     ''' <summary>
@@ -72,17 +81,13 @@ Module loginmodule
     ''' </summary>
     Public Sub sidestatusroutine()
         Dim objaddin As AddinModule = ObroVik.MSO.OBDELIXAddinModule.CurrentInstance
-        sidepaneinstance()
-        If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 And Not custompanewindow Is Nothing Then
-            custompanewindow.Visible = True
-            custompanewindow.Activate()
-        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 And Not wordcustompanewindow Is Nothing Then
-            wordcustompanewindow.Visible = True
-            wordcustompanewindow.Activate()
-        ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 And Not powercustompanewindow Is Nothing Then
-            powercustompanewindow.Visible = True
-            powercustompanewindow.Activate()
-            powercustompanewindow.Size = New System.Drawing.Size(288, 574)
+        Dim objpane As Object = sidepaneinstance()
+        If Not objpane Is Nothing Then
+            objpane.Visible = True
+            objpane.Activate()
+            If StrComp(typeofobject, "Power", CompareMethod.Text) = 0 Then
+                objpane.Size = New System.Drawing.Size(288, 574)
+            End If
         End If
         objaddin.getstatus("")
         sidecontrolroutine(objaddin)
@@ -99,22 +104,46 @@ Module loginmodule
     End Sub
 
     ''' <summary>
-    ''' Takes the host's pane instance, when there is one, as the WindowActivate handlers do;
-    ''' loginaccounts and the refreshers drive it.
+    ''' Takes the host's pane instance, when there is one, as the WindowActivate handlers do, and
+    ''' returns it. loginaccounts and the refreshers drive the pane; when the host has none yet,
+    ''' they get one that is not shown.
     ''' </summary>
-    Private Sub sidepaneinstance()
+    Private Function sidepaneinstance() As Object
         Dim objaddin As AddinModule = ObroVik.MSO.OBDELIXAddinModule.CurrentInstance
-        If objaddin Is Nothing Then
-            Exit Sub
+        Dim objpane As Object = Nothing
+        If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
+            objpane = objaddin.ObdelixExcelTaskPanesCollectionItem3.TaskPaneInstance
+            If Not objpane Is Nothing Then
+                custompanewindow = objpane
+            ElseIf custompanewindow Is Nothing Then
+                custompanewindow = New OBDELIXExcelTaskPane2
+            End If
+        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 Then
+            objpane = objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance
+            If Not objpane Is Nothing Then
+                wordcustompanewindow = objpane
+            ElseIf wordcustompanewindow Is Nothing Then
+                wordcustompanewindow = New OBDELIXWordTaskPane1
+            End If
+        ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 Then
+            objpane = objaddin.ObdelixPowerPointTaskPanesCollectionItem1.TaskPaneInstance
+            If Not objpane Is Nothing Then
+                powercustompanewindow = objpane
+            ElseIf powercustompanewindow Is Nothing Then
+                powercustompanewindow = New OBDELIXPowerPointTaskPane1
+            End If
         End If
-        If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 And Not objaddin.ObdelixExcelTaskPanesCollectionItem3.TaskPaneInstance Is Nothing Then
-            custompanewindow = objaddin.ObdelixExcelTaskPanesCollectionItem3.TaskPaneInstance
-        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 And Not objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance Is Nothing Then
-            wordcustompanewindow = objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance
-        ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 And Not objaddin.ObdelixPowerPointTaskPanesCollectionItem1.TaskPaneInstance Is Nothing Then
-            powercustompanewindow = objaddin.ObdelixPowerPointTaskPanesCollectionItem1.TaskPaneInstance
+        Return objpane
+    End Function
+
+    Private Function panesenabled(ByVal objaddin As AddinModule) As Boolean
+        If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
+            Return objaddin.ObdelixExcelTaskPanesCollectionItem3.Enabled
+        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 Then
+            Return objaddin.ObdelixWordTaskPanesCollectionItem2.Enabled
         End If
-    End Sub
+        Return objaddin.ObdelixPowerPointTaskPanesCollectionItem1.Enabled
+    End Function
 
     Private Function hostregpath() As String
         If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
