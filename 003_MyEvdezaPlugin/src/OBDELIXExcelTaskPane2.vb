@@ -9,6 +9,13 @@ Public Class OBDELIXExcelTaskPane2
         signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
     End Sub
 
+    Private Sub OBDELIXExcelTaskPane2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If gloginsuccess Then
+            custompanewindow = Me
+            sidepaneloaded()
+        End If
+    End Sub
+
     Private Sub Labelproxysettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labelproxysettings.Click
         Dim objproxy As New frmproxy
         objproxy.ShowDialog()

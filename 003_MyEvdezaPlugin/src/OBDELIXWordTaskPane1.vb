@@ -9,6 +9,13 @@ Public Class OBDELIXWordTaskPane1
         signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
     End Sub
 
+    Private Sub OBDELIXWordTaskPane1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If gloginsuccess Then
+            wordcustompanewindow = Me
+            sidepaneloaded()
+        End If
+    End Sub
+
     Private Sub Labelproxysettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labelproxysettings.Click
         Dim objproxy As New frmproxy
         objproxy.ShowDialog()

@@ -93,6 +93,16 @@ Module loginmodule
         sidecontrolroutine(objaddin)
     End Sub
 
+    ''' <summary>
+    ''' A pane that its manager makes after a sign-in (at the first WindowActivate the add-in's
+    ''' handler runs before the pane exists) shows the signed-in panels.
+    ''' </summary>
+    Public Sub sidepaneloaded()
+        If gloginsuccess Then
+            sidecontrolroutine(ObroVik.MSO.OBDELIXAddinModule.CurrentInstance)
+        End If
+    End Sub
+
     Private Sub sidecontrolroutine(ByVal objaddin As AddinModule)
         If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
             objaddin.excelsidecontrolwindowload("")

@@ -92,7 +92,7 @@ Public Class SignInTests
             Assert.True(RibbonButton(host, caption).Visible AndAlso RibbonButton(host, caption).Enabled, caption)
         Next
         Assert.False(BarButton(host, Res.ribbon_signin).Visible)
-        Assert.True(BarButton(host, Res.Wordcustompane_signout).Enabled)
+        Assert.True(BarButton(host, Res.Wordcustompane_signout).Visible AndAlso BarButton(host, Res.Wordcustompane_signout).Enabled)
         Assert.Equal(TestUser, File.ReadAllText(TicketFile(gEvdezaTicketId)))
     End Sub
 
@@ -207,6 +207,12 @@ Public Class SignInTests
         Assert.False(File.Exists(TicketFile(ticket)))
         Assert.Equal("", gEvdezaTicketId)
         Assert.Equal(TestUser, DecryptName(AddinKey("excel").GetValue("zohousername")))
+
+        ' The next start signs in with them, and the pane made after the first activation shows it.
+        host = StartHost("excel")
+        AssertSignedIn(host)
+        Assert.False(FindControl(Of Panel)(SidePane(host), "Panellogininfo").Visible)
+        Assert.True(FindControl(Of Label)(SidePane(host), "Labellogout").Visible)
     End Sub
 
     <Fact>
