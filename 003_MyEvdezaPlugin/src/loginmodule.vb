@@ -36,7 +36,6 @@ Module loginmodule
             objpane.Visible = True
             objpane.Activate()
             sidecontrolroutine(objaddin)
-            objpane.TextBoxusername.Focus()
         ElseIf Not panesenabled(objaddin) Then
             Dim objlogin As New login
             objlogin.ShowDialog()

@@ -216,8 +216,11 @@ Public Class SignInTests
     End Sub
 
     <Fact>
-    Public Sub PowerPointWithoutAPaneSignsInThroughTheLoginDialog()
+    Public Sub PowerPointSignInShowsThePaneLoginOrWithoutAPaneTheLoginDialog()
         Dim host = StartSignedOut("powerpoint")
+        ' With a pane, Sign In shows its login panel.
+        Assert.Empty(Answering(Sub() ClickControl(RibbonButton(host, Res.ribbon_signin))))
+        Assert.True(FindControl(Of Panel)(SidePane(host), "Panellogininfo").Visible)
         ' No pane: the item makes none, and the add-in has never held one.
         Addin(host).ObdelixPowerPointTaskPanesCollectionItem1.Enabled = False
         powercustompanewindow = Nothing
