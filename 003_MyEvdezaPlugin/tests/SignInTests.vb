@@ -151,6 +151,29 @@ Public Class SignInTests
         Assert.True(FindControl(Of Panel)(SidePane(host), "Panellogininfo").Visible)
     End Sub
 
+    <Fact>
+    Public Sub TheProxySettingsLabelSetsTheProxyValues()
+        Dim host = StartSignedOut("word")
+        Try
+            Answering(Sub() ClickControl(FindControl(Of Label)(SidePane(host), "Labelproxysettings")),
+                      Sub(f)
+                          FindControl(Of TextBox)(f, "TextBoxserver").Text = "proxy.example"
+                          FindControl(Of TextBox)(f, "TextBoxport").Text = "3128"
+                          FindControl(Of TextBox)(f, "TextBoxusername").Text = "proxyuser"
+                          FindControl(Of TextBox)(f, "TextBoxpassword").Text = "proxypass"
+                          ClickControl(FindControl(Of Button)(f, "Buttonok"))
+                      End Sub)
+
+            Assert.Equal({"proxy.example", "proxyuser", "proxypass"}, {gzohoproxyserver, gzohoproxyuser, gzohoproxypass})
+            Assert.Equal(3128, gzohoproxyport)
+        Finally
+            gzohoproxyuser = ""
+            gzohoproxypass = ""
+            gzohoproxyserver = ""
+            gzohoproxyport = 0
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("", "x")>
     <InlineData("x", "")>
