@@ -50,16 +50,23 @@ namespace ObroVik.Tests
 			AddinName = "MSO Test";
 			SupportedApps = OBDELIXOfficeHostApp.ohaExcel | OBDELIXOfficeHostApp.ohaWord | OBDELIXOfficeHostApp.ohaPowerPoint;
 
-			Open.OnClick += (s, c, p) => Log.Add("OnClick " + c.Id);
-			BarOpen.Click += s => Log.Add("Click " + ((OBDELIXCommandBarButton)s).Caption);
-			WordEvents.WindowActivate += (s, doc, w) => Log.Add("WindowActivate " + ((Microsoft.Office.Interop.Word.Document)doc).Name);
-			WordEvents.Startup += (s, e) => Log.Add("Startup");
-			WordEvents.Quit += (s, e) => Log.Add("Quit");
-			ExcelEvents.WindowActivate += (s, wb, w) => Log.Add("WindowActivate " + ((Microsoft.Office.Interop.Excel.Workbook)wb).Name);
-			PowerPointEvents.WindowActivate += (s, p, w) => Log.Add("WindowActivate " + ((Microsoft.Office.Interop.PowerPoint.Presentation)p).Name);
-			foreach (IComponent c in components.Components) c.Disposed += (s, e) => Log.Add("Disposed " + s.GetType().Name);
+			Open.OnClick += (s, c, p) => Note("OnClick " + c.Id);
+			BarOpen.Click += s => Note("Click " + ((OBDELIXCommandBarButton)s).Caption);
+			WordEvents.WindowActivate += (s, doc, w) => Note("WindowActivate " + ((Microsoft.Office.Interop.Word.Document)doc).Name);
+			WordEvents.Startup += (s, e) => Note("Startup");
+			WordEvents.Quit += (s, e) => Note("Quit");
+			ExcelEvents.WindowActivate += (s, wb, w) => Note("WindowActivate " + ((Microsoft.Office.Interop.Excel.Workbook)wb).Name);
+			PowerPointEvents.WindowActivate += (s, p, w) => Note("WindowActivate " + ((Microsoft.Office.Interop.PowerPoint.Presentation)p).Name);
+			foreach (IComponent c in components.Components) c.Disposed += (s, e) => Note("Disposed " + s.GetType().Name);
 			// As a task-pane manager joins the module's events.
 			connector = new ConnectionPointConnector(this, this, new Guid("441D6D15-71C6-43f7-89AF-B56EA1516DAE"));
+		}
+
+		/// <summary>Records what reached the module; printed too, for a look at OfficeHost by hand.</summary>
+		private void Note(string what)
+		{
+			Log.Add(what);
+			Console.WriteLine(what);
 		}
 
 		public override IContainer GetContainer()
@@ -67,9 +74,9 @@ namespace ObroVik.Tests
 			return components;
 		}
 
-		void IOBDELIXAddinModuleEvents.AddinInitialize(object sender, EventArgs e) { Log.Add("AddinInitialize " + HostType); }
-		void IOBDELIXAddinModuleEvents.AddinStartupComplete(object sender, EventArgs e) { Log.Add("AddinStartupComplete"); }
-		void IOBDELIXAddinModuleEvents.AddinBeginShutdown(object sender, EventArgs e) { Log.Add("AddinBeginShutdown"); }
-		void IOBDELIXAddinModuleEvents.AddinFinalize(object sender, EventArgs e) { Log.Add("AddinFinalize"); }
+		void IOBDELIXAddinModuleEvents.AddinInitialize(object sender, EventArgs e) { Note("AddinInitialize " + HostType); }
+		void IOBDELIXAddinModuleEvents.AddinStartupComplete(object sender, EventArgs e) { Note("AddinStartupComplete"); }
+		void IOBDELIXAddinModuleEvents.AddinBeginShutdown(object sender, EventArgs e) { Note("AddinBeginShutdown"); }
+		void IOBDELIXAddinModuleEvents.AddinFinalize(object sender, EventArgs e) { Note("AddinFinalize"); }
 	}
 }

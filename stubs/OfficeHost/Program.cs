@@ -84,7 +84,7 @@ namespace OfficeHost
 			OfficeApplication application = CreateApplication(app);
 			LoadAddins(application, AppKeyName(app));
 			if (file != null) application.OpenInPlaceOfNew(file);
-			application.MainWindow.FormClosing += (s, e) => Shutdown(application);
+			application.MainWindow.FormClosing += (s, e) => UnloadAddins(application);
 			application.Start();
 			return application;
 		}
@@ -137,8 +137,14 @@ namespace OfficeHost
 			return "Microsoft.PowerPoint.Presentation";
 		}
 
-		/// <summary>Quits as Office does: raises Quit, then OnBeginShutdown and OnDisconnection of each add-in, and closes the window.</summary>
+		/// <summary>Quits as Office does: closes the window, which raises Quit, then calls OnBeginShutdown and OnDisconnection of each add-in.</summary>
 		public static void Shutdown(OfficeApplication app)
+		{
+			if (app.MainWindow.Visible) app.MainWindow.Close();
+			else UnloadAddins(app);
+		}
+
+		static void UnloadAddins(OfficeApplication app)
 		{
 			List<object> addins;
 			if (!loaded.TryGetValue(app, out addins)) return;
@@ -152,7 +158,6 @@ namespace OfficeHost
 				Array custom = new object[0];
 				((IDTExtensibility2)addin).OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
 			}
-			if (!app.MainWindow.IsDisposed && app.MainWindow.Visible) app.MainWindow.Close();
 		}
 
 		/// <summary>Creates the registered class of a ProgId (HKCR\ProgId\CLSID, then the CLSID's InprocServer32 CodeBase and Class).</summary>
