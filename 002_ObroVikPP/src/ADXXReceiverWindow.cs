@@ -40,11 +40,11 @@ namespace ObroVik.PP
 
 	/// <summary>
 	/// A region's close button was clicked: the receiver gets msgObdelixCommand with wParam
-	/// CloseButtonClick and the pane's handle in lParam, and the manager handles the click.
+	/// OBDELIXForm.CloseButtonClickCommand and the pane's handle in lParam, and the manager
+	/// handles the click.
 	/// </summary>
 	internal sealed class RegionCloseButtonClickMessage
 	{
-		internal const int CloseButtonClick = 1;
 		private IntPtr receiverHandle;
 		private OBDELIXPowerPointTaskPanesManager manager;
 
@@ -55,7 +55,7 @@ namespace ObroVik.PP
 		}
 		internal bool Process(ref Message m)
 		{
-			if (m.HWnd != this.receiverHandle || m.Msg != (int)ObroVik.Extensions.SubclassMessages.msgObdelixCommand || m.WParam.ToInt32() != CloseButtonClick)
+			if (m.HWnd != this.receiverHandle || m.Msg != (int)ObroVik.Extensions.SubclassMessages.msgObdelixCommand || m.WParam.ToInt32() != ObroVik.Extensions.OBDELIXForm.CloseButtonClickCommand)
 				return false;
 			this.manager.DoRegionCloseButtonClick(m.LParam);
 			return true;

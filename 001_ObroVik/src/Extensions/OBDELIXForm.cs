@@ -20,6 +20,11 @@ namespace ObroVik.Extensions
 		/// Appended to the layout key to name the registry value holding the region's size.
 		/// </summary>
 		internal const string SizeKeyValue = "Size";
+		/// <summary>
+		/// The wParam of the msgObdelixCommand a region's close button sends to the receiver
+		/// window; lParam is the pane's handle.
+		/// </summary>
+		internal const int CloseButtonClickCommand = 1;
 
 		internal AppWindowProperty fAppWindowProperty = new AppWindowProperty();
 		internal ObdelixFormRegion fFormRegion;
@@ -150,11 +155,13 @@ namespace ObroVik.Extensions
 			this.TopLevel = false;
 			this.FormBorderStyle = FormBorderStyle.None;
 			this.LoadLayoutSize();
+			fFormRegion.UpdateCloseButton(fAppWindowProperty.CloseButton);
 			fContainer.Insert(host, (OBDELIXWindowLayout)fAppWindowProperty.Layout, this.PositionInZOrder.ToInt32(), fAppWindowProperty.Splitter != 0);
 			if (this.GetRegionState() == ObdelixInternalRegionState.ssUnknown)
 				this.SetRegionState(this.GetDefaultRegionState());
 			fInjected = true;
 			base.Visible = true;
+			fContainer.KeepSize();
 		}
 
 		public new virtual void Show()

@@ -36,6 +36,13 @@ namespace ObroVik.Extensions
 				host.Controls.SetChildIndex(fSplitter, host.Controls.GetChildIndex(fForm));
 				fSplitter.SplitterMoved += new SplitterEventHandler(this.SplitterMoved);
 			}
+		}
+		/// <summary>
+		/// Called once the pane is shown and laid out in the app window: the size a refused
+		/// splitter move goes back to.
+		/// </summary>
+		internal void KeepSize()
+		{
 			fSize = fForm.Size;
 		}
 		internal void Remove()
