@@ -104,14 +104,6 @@ namespace ObroVik.Extensions
 			return string.Empty;
 		}
 
-		static bool IsObdelixForm(Control c)
-		{
-			for (Type t = c.GetType(); t != null; t = t.BaseType)
-				if (t.FullName == "ObroVik.Extensions.OBDELIXForm")
-					return true;
-			return false;
-		}
-
 		/// <summary>
 		/// True when hWnd is a task pane or inside one; formHandle then gets the pane's handle.
 		/// </summary>
@@ -119,7 +111,7 @@ namespace ObroVik.Extensions
 		{
 			for (Control c = hWnd == IntPtr.Zero ? null : Control.FromHandle(hWnd); c != null; c = c.Parent)
 			{
-				if (IsObdelixForm(c))
+				if (c is OBDELIXForm)
 				{
 					formHandle = c.Handle;
 					return true;
@@ -184,7 +176,7 @@ namespace ObroVik.Extensions
 			foreach (IntPtr child in WindowsAPI.GetChildWindows(appHandle))
 			{
 				Control c = Control.FromHandle(child);
-				if (c == null || !IsObdelixForm(c))
+				if (!(c is OBDELIXForm))
 					continue;
 				switch (layout)
 				{

@@ -13,7 +13,7 @@ namespace ObroVik.Tests.Extensions
 	/// <summary>Windows made of controls named like the host's window classes.</summary>
 	static class Win
 	{
-		public const int WM_CREATE = 1, WM_SHOWWINDOW = 24, WM_WINDOWPOSCHANGING = 70;
+		public const int WM_CREATE = 1, WM_SETFOCUS = 7, WM_KILLFOCUS = 8, WM_SHOWWINDOW = 24, WM_WINDOWPOSCHANGING = 70;
 
 		public static Control Child(Control parent, string className, bool visible = true)
 		{
@@ -34,6 +34,11 @@ namespace ObroVik.Tests.Extensions
 		public static void Send(Control c, int msg, int wParam = 0, IntPtr lParam = default(IntPtr))
 		{
 			WindowsAPI.SendMessage(c.Handle, msg, new IntPtr(wParam), lParam);
+		}
+
+		public static void Send(Control c, int msg, IntPtr wParam)
+		{
+			WindowsAPI.SendMessage(c.Handle, msg, wParam, IntPtr.Zero);
 		}
 	}
 
@@ -117,6 +122,21 @@ namespace ObroVik.Tests.Extensions
 			Win.Send(preview, Win.WM_SHOWWINDOW, 0);
 			AssertLast(preview, false);
 			Assert.Equal(2, receiver.Got.Count);
+		}
+
+		[Fact]
+		public void FocusInATaskPaneGivesActiveFormHandle()
+		{
+			ADXOEHook hook = Hook();
+			OBDELIXForm pane = new OBDELIXForm { TopLevel = false, Name = "Pane" };
+			TextBox edit = new TextBox();
+			pane.Controls.Add(edit);
+			host.Controls.Add(pane);
+			pane.Show();
+			Win.Send(edit, Win.WM_SETFOCUS);
+			Assert.Equal(pane.Handle, hook.ActiveFormHandle);
+			Win.Send(edit, Win.WM_KILLFOCUS, list.Handle);
+			Assert.Equal(IntPtr.Zero, hook.ActiveFormHandle);
 		}
 
 		[Fact]
