@@ -22,6 +22,29 @@ namespace OfficeHost
 	public static class Program
 	{
 		static readonly Dictionary<OfficeApplication, List<object>> loaded = new Dictionary<OfficeApplication, List<object>>();
+		static readonly List<string> addinFolders = new List<string>();
+
+		/// <summary>
+		/// An add-in's own references are found in its folder whatever version they ask for, as the runtime does for a
+		/// COM add-in it loads by CodeBase (the add-in's binding redirects do not reach the host's process).
+		/// </summary>
+		static Program()
+		{
+			AppDomain.CurrentDomain.AssemblyResolve += (s, e) => {
+				string file = new AssemblyName(e.Name).Name + ".dll";
+				foreach (string folder in addinFolders.ToArray()) {
+					if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
+				}
+				return null;
+			};
+		}
+
+		static Assembly LoadAddinAssembly(string path)
+		{
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
+		}
 
 		[STAThread]
 		public static int Main(string[] args)
@@ -170,7 +193,7 @@ namespace OfficeHost
 			}
 			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(@"CLSID\" + clsid + @"\InprocServer32")) {
 				if (k == null) throw new COMException("Class " + clsid + " is not registered.", unchecked((int)0x80040154));
-				Assembly asm = Assembly.LoadFrom(new Uri((string)k.GetValue("CodeBase")).LocalPath);
+				Assembly asm = LoadAddinAssembly(new Uri((string)k.GetValue("CodeBase")).LocalPath);
 				Type t = asm.GetType((string)k.GetValue("Class"), true);
 				return Activator.CreateInstance(t);
 			}
@@ -206,7 +229,7 @@ namespace OfficeHost
 
 		public static void RegisterAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				string progId = Marshal.GenerateProgIdForType(t);
 				string clsid = "{" + Marshal.GenerateGuidForType(t).ToString().ToUpperInvariant() + "}";
@@ -232,7 +255,7 @@ namespace OfficeHost
 
 		public static void UnregisterAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				CallRegistrationFunctions(t, typeof(ComUnregisterFunctionAttribute));
 				Registry.ClassesRoot.DeleteSubKeyTree(Marshal.GenerateProgIdForType(t), false);
