@@ -14,7 +14,7 @@ namespace Microsoft.Office.Core
 	public abstract class OfficeApplication
 	{
 		readonly string progId;
-		readonly StatusStrip statusStrip = new StatusStrip();
+		readonly StatusStrip statusStrip = new StatusStrip { AutoSize = false, Height = 22 };
 		readonly ToolStripStatusLabel status = new ToolStripStatusLabel();
 		internal readonly List<OfficeDocument> Open = new List<OfficeDocument>();
 		int untitled;
