@@ -30,6 +30,8 @@ namespace ObroVikPP.Tests
 			PPTestAddin.Setup = null;
 			TestPane.Created = null;
 			OfficeHost.Program.UnregisterAssembly(assembly);
+			using (RegistryKey key = Registry.CurrentUser.OpenSubKey(@"Software\Microsoft\Office\PowerPoint\AddIns\ADXPPForm", true))
+				if (key != null) key.DeleteValue("LeftSize", false);
 		}
 
 		PPTestAddin Start()
