@@ -111,9 +111,12 @@ namespace ObroVik.Extensions
 				return ObdelixInternalRegionState.ssUnknown;
 			return fFormRegion.State;
 		}
+		/// <summary>
+		/// The state does not change while an event that locks it is being raised.
+		/// </summary>
 		internal void SetRegionState(ObdelixInternalRegionState state)
 		{
-			if (fFormRegion != null)
+			if (fFormRegion != null && !OBDELIXEventRaising.RegionStateLocked)
 				fFormRegion.State = state;
 		}
 
@@ -142,7 +145,7 @@ namespace ObroVik.Extensions
 		{
 			Utils.CopyAppWindowProperty(ref fAppWindowProperty, appWindowProperty);
 			fHostVersion = appWindowProperty.HostVersion;
-			fBorderSize = ((int)appWindowProperty.RegionBorder == 0) ? 0 : 1;
+			fBorderSize = (appWindowProperty.RegionBorder == OBDELIXInternalRegionBorderStyle.ScpsbNone) ? 0 : 1;
 		}
 
 		/// <summary>
