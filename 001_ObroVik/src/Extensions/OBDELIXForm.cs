@@ -20,6 +20,11 @@ namespace ObroVik.Extensions
 		/// Appended to the layout key to name the registry value holding the region's size.
 		/// </summary>
 		internal const string SizeKeyValue = "Size";
+		/// <summary>
+		/// The wParam of the msgObdelixCommand a region's close button sends to the receiver
+		/// window; lParam is the pane's handle.
+		/// </summary>
+		internal const int CloseButtonClickCommand = 1;
 
 		internal AppWindowProperty fAppWindowProperty = new AppWindowProperty();
 		internal ObdelixFormRegion fFormRegion;
@@ -106,9 +111,12 @@ namespace ObroVik.Extensions
 				return ObdelixInternalRegionState.ssUnknown;
 			return fFormRegion.State;
 		}
+		/// <summary>
+		/// The state does not change while an event that locks it is being raised.
+		/// </summary>
 		internal void SetRegionState(ObdelixInternalRegionState state)
 		{
-			if (fFormRegion != null)
+			if (fFormRegion != null && !OBDELIXEventRaising.RegionStateLocked)
 				fFormRegion.State = state;
 		}
 
@@ -137,7 +145,7 @@ namespace ObroVik.Extensions
 		{
 			Utils.CopyAppWindowProperty(ref fAppWindowProperty, appWindowProperty);
 			fHostVersion = appWindowProperty.HostVersion;
-			fBorderSize = ((int)appWindowProperty.RegionBorder == 0) ? 0 : 1;
+			fBorderSize = (appWindowProperty.RegionBorder == OBDELIXInternalRegionBorderStyle.ScpsbNone) ? 0 : 1;
 		}
 
 		/// <summary>
@@ -150,11 +158,13 @@ namespace ObroVik.Extensions
 			this.TopLevel = false;
 			this.FormBorderStyle = FormBorderStyle.None;
 			this.LoadLayoutSize();
+			fFormRegion.UpdateCloseButton(fAppWindowProperty.CloseButton);
 			fContainer.Insert(host, (OBDELIXWindowLayout)fAppWindowProperty.Layout, this.PositionInZOrder.ToInt32(), fAppWindowProperty.Splitter != 0);
 			if (this.GetRegionState() == ObdelixInternalRegionState.ssUnknown)
 				this.SetRegionState(this.GetDefaultRegionState());
 			fInjected = true;
 			base.Visible = true;
+			fContainer.KeepSize();
 		}
 
 		public new virtual void Show()
