@@ -24,6 +24,8 @@ Public Module AddinHost
     Public RunFolder As String
     Public ServerPort As Integer
     Private server As Process
+    ''' <summary>What the server printed: seed lines, then one line per request ("GET path -> 200 ..."), and errors.</summary>
+    Public ReadOnly ServerLog As New List(Of String)
     Private ReadOnly hosts As New Dictionary(Of OfficeApplication, AddinModule)
 
     Public ReadOnly Property ServerUrl As String
@@ -70,14 +72,30 @@ Public Module AddinHost
     Private Function StartServer(ParamArray seed As String()) As List(Of String)
         Dim exe = Path.Combine(Path.GetDirectoryName(GetType(AddinHost).Assembly.Location), "EvdezaServer.exe")
         Dim args = String.Join(" ", {"""" & exe & """", "--port", ServerPort.ToString(), "--data", """" & ServerData & """", "--user", TestUser & ":" & TestPassword}.Concat(seed.Select(Function(a) """" & a & """")))
-        server = Process.Start(New ProcessStartInfo("mono", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        server = New Process With {.StartInfo = New ProcessStartInfo("mono", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}}
         Dim lines As New List(Of String)
-        Dim line = server.StandardOutput.ReadLine()
-        While line IsNot Nothing AndAlso Not line.StartsWith("EvdezaServer listening")
-            lines.Add(line)
-            line = server.StandardOutput.ReadLine()
-        End While
-        If line Is Nothing Then Throw New InvalidOperationException("EvdezaServer did not start: " & String.Join(" ", lines) & server.StandardError.ReadToEnd())
+        Dim ready As New Threading.ManualResetEvent(False)
+        Dim listening = False
+        AddHandler server.OutputDataReceived, Sub(s, e)
+                                                  If e.Data Is Nothing Then ready.Set() : Return
+                                                  SyncLock ServerLog
+                                                      ServerLog.Add(e.Data)
+                                                  End SyncLock
+                                                  If listening Then Return
+                                                  listening = e.Data.StartsWith("EvdezaServer listening")
+                                                  If listening Then ready.Set() Else lines.Add(e.Data)
+                                              End Sub
+        AddHandler server.ErrorDataReceived, Sub(s, e)
+                                                 If e.Data Is Nothing Then Return
+                                                 SyncLock ServerLog
+                                                     ServerLog.Add(e.Data)
+                                                 End SyncLock
+                                             End Sub
+        server.Start()
+        server.BeginOutputReadLine()
+        server.BeginErrorReadLine()
+        ready.WaitOne(30000)
+        If Not listening Then Throw New InvalidOperationException("EvdezaServer did not start: " & String.Join(" ", ServerLog))
         Return lines
     End Function
 
