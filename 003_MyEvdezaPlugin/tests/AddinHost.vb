@@ -45,7 +45,8 @@ Public Module AddinHost
         If RunFolder IsNot Nothing Then Return
         RunFolder = Path.Combine(Path.GetTempPath(), "evdeza-tests-" & Process.GetCurrentProcess().Id & "-" & Date.Now.Ticks)
         Directory.CreateDirectory(RunFolder)
-        ' Mono keeps HKCU under ~/.mono/registry (no variable moves it) and HKCR/HKLM under MONO_REGISTRY_PATH.
+        ' Mono keeps the registry in files (HKCU under ~/.mono/registry, HOME read at start-up, so no variable moves
+        ' it now; HKCR and HKLM under /etc/mono/registry): both stores go to this run's folder.
         Dim store = GetType(Object).Assembly.GetType("Microsoft.Win32.KeyHandler")
         If store IsNot Nothing Then
             store.GetField("user_store", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Path.Combine(RunFolder, "registry"))
@@ -57,15 +58,16 @@ Public Module AddinHost
         probe.Start()
         ServerPort = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
-        StartServer()
-        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(s, e) StopRun()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) StopRun()
         OfficeHost.Program.RegisterAssembly(GetType(AddinModule).Assembly.Location)
         For Each app In {"word", "excel", "powerpoint"}
             For Each name In {"accountsurl", "docsserver", "sheetserver", "writerserver"}
                 OfficeHost.Program.WriteSetting(app, ProgId, name, ServerUrl)
             Next
         Next
+        ' After the registry's own exit handler (it writes what is still open), so the run folder goes last.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(s, e) StopRun()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) StopRun()
+        StartServer()
     End Sub
 
     ''' <summary>Starts the server with the user and any seed options (see its header); returns its lines before "listening".</summary>
