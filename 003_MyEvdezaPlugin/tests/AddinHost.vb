@@ -1,8 +1,8 @@
 ' The shared fixture of the add-in's tests: on first use it gives this test run its own registry and AppData
 ' folder, starts stubs/EvdezaServer (mono, child process) on a free loopback port with a temp data folder and a
 ' user, registers the add-in as OfficeHost /regserver does and writes the four server settings for each
-' application. StartHost then starts a stand-in application with the add-in loaded, as OfficeHost does; the other
-' helpers find the Evdeza ribbon tab, its buttons, the command bar and the side pane in that host, click controls
+' application. StartHost then starts a stand-in application with the add-in loaded, as OfficeHost does; tests
+' find the Evdeza ribbon tab, its buttons, the command bar and the side pane in that host, click controls
 ' and answer dialogs. Test classes inherit AddinTest, which sets this up and shuts the hosts down after each test.
 Imports System.Diagnostics
 Imports System.IO
