@@ -24,26 +24,26 @@ namespace OfficeHost
 		static readonly Dictionary<OfficeApplication, List<object>> loaded = new Dictionary<OfficeApplication, List<object>>();
 		static readonly List<string> addinFolders = new List<string>();
 
+		/// <summary>
+		/// An add-in's own references are found in its folder whatever version they ask for, as the runtime does for a
+		/// COM add-in it loads by CodeBase (the add-in's binding redirects do not reach the host's process).
+		/// </summary>
 		static Program()
 		{
-			AppDomain.CurrentDomain.AssemblyResolve += ResolveFromAddinFolders;
-		}
-
-		/// <summary>Finds an add-in's dependencies beside it (the folder of its CodeBase), as Office's loading does.</summary>
-		static Assembly ResolveFromAddinFolders(object sender, ResolveEventArgs e)
-		{
-			string file = new AssemblyName(e.Name).Name + ".dll";
-			foreach (string folder in addinFolders.ToArray()) {
-				if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
-			}
-			return null;
+			AppDomain.CurrentDomain.AssemblyResolve += (s, e) => {
+				string file = new AssemblyName(e.Name).Name + ".dll";
+				foreach (string folder in addinFolders.ToArray()) {
+					if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
+				}
+				return null;
+			};
 		}
 
 		static Assembly LoadAddinAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(path);
-			if (!addinFolders.Contains(Path.GetDirectoryName(path))) addinFolders.Add(Path.GetDirectoryName(path));
-			return asm;
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
 		}
 
 		[STAThread]
@@ -107,7 +107,7 @@ namespace OfficeHost
 			OfficeApplication application = CreateApplication(app);
 			LoadAddins(application, AppKeyName(app));
 			if (file != null) application.OpenInPlaceOfNew(file);
-			application.MainWindow.FormClosing += (s, e) => Shutdown(application);
+			application.MainWindow.FormClosing += (s, e) => UnloadAddins(application);
 			application.Start();
 			return application;
 		}
@@ -160,8 +160,14 @@ namespace OfficeHost
 			return "Microsoft.PowerPoint.Presentation";
 		}
 
-		/// <summary>Quits as Office does: raises Quit, then OnBeginShutdown and OnDisconnection of each add-in, and closes the window.</summary>
+		/// <summary>Quits as Office does: closes the window, which raises Quit, then calls OnBeginShutdown and OnDisconnection of each add-in.</summary>
 		public static void Shutdown(OfficeApplication app)
+		{
+			if (app.MainWindow.Visible) app.MainWindow.Close();
+			else UnloadAddins(app);
+		}
+
+		static void UnloadAddins(OfficeApplication app)
 		{
 			List<object> addins;
 			if (!loaded.TryGetValue(app, out addins)) return;
@@ -175,7 +181,6 @@ namespace OfficeHost
 				Array custom = new object[0];
 				((IDTExtensibility2)addin).OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, ref custom);
 			}
-			if (!app.MainWindow.IsDisposed && app.MainWindow.Visible) app.MainWindow.Close();
 		}
 
 		/// <summary>Creates the registered class of a ProgId (HKCR\ProgId\CLSID, then the CLSID's InprocServer32 CodeBase and Class).</summary>
@@ -224,7 +229,7 @@ namespace OfficeHost
 
 		public static void RegisterAssembly(string path)
 		{
-			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				string progId = Marshal.GenerateProgIdForType(t);
 				string clsid = "{" + Marshal.GenerateGuidForType(t).ToString().ToUpperInvariant() + "}";
@@ -250,7 +255,7 @@ namespace OfficeHost
 
 		public static void UnregisterAssembly(string path)
 		{
-			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				CallRegistrationFunctions(t, typeof(ComUnregisterFunctionAttribute));
 				Registry.ClassesRoot.DeleteSubKeyTree(Marshal.GenerateProgIdForType(t), false);
