@@ -56,6 +56,7 @@ Partial Public Class AddinModule
         Me.ObdelixRibbonGroup1 = New ObroVik.MSO.OBDELIXRibbonGroup(Me.components)
         Me.ObdelixRibbonsave = New ObroVik.MSO.OBDELIXRibbonButton(Me.components)
         Me.ObdelixRibbonsaveas = New ObroVik.MSO.OBDELIXRibbonButton(Me.components)
+        Me.ObdelixRibbonconflictbutton = New ObroVik.MSO.OBDELIXRibbonButton(Me.components)
 
 
         Me.ObdelixRibbonGroup2 = New ObroVik.MSO.OBDELIXRibbonGroup(Me.components)
@@ -166,6 +167,7 @@ Partial Public Class AddinModule
         Me.ObdelixRibbonGroup1.Caption = My.Resources.commonresource.ribbon_save
         Me.ObdelixRibbonGroup1.Controls.Add(Me.ObdelixRibbonsave)
         Me.ObdelixRibbonGroup1.Controls.Add(Me.ObdelixRibbonsaveas)
+        Me.ObdelixRibbonGroup1.Controls.Add(Me.ObdelixRibbonconflictbutton)
         Me.ObdelixRibbonGroup1.Id = "obdelixRibbonGroup_c8b187e6556645bcbc90faf7689b3c00"
         Me.ObdelixRibbonGroup1.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.ObdelixRibbonGroup1.Ribbons = CType(5767168, ObroVik.MSO.OBDELIXRibbons)
@@ -191,6 +193,15 @@ Partial Public Class AddinModule
 
         Me.ObdelixRibbonsaveas.ScreenTip = "Save a copy of this document to Evdeza"
         Me.ObdelixRibbonsaveas.Size = ObroVik.MSO.OBDELIXRibbonXControlSize.Large
+
+        Me.ObdelixRibbonconflictbutton.Caption = "Resolve Conflict"
+        Me.ObdelixRibbonconflictbutton.Enabled = False
+        Me.ObdelixRibbonconflictbutton.Id = "obdelixRibbonButton_661e3960a92243fdaa03452ba192038c"
+        Me.ObdelixRibbonconflictbutton.ImageMso = "FileSave"
+        Me.ObdelixRibbonconflictbutton.ImageTransparentColor = System.Drawing.Color.Transparent
+        Me.ObdelixRibbonconflictbutton.Ribbons = CType(5767168, ObroVik.MSO.OBDELIXRibbons)
+        Me.ObdelixRibbonconflictbutton.ScreenTip = "Drop the newer-version mark and save the document in the evdeza"
+        Me.ObdelixRibbonconflictbutton.Size = ObroVik.MSO.OBDELIXRibbonXControlSize.Large
 
 
         Me.ObdelixRibbonGroup2.Caption = My.Resources.commonresource.ribbon_credent
@@ -466,11 +477,13 @@ Partial Public Class AddinModule
 
                 ObdelixRibbonsaveas.Enabled = True
                 ObdelixRibbonsave.Enabled = True
+                ObdelixRibbonconflictbutton.Enabled = True
                 savebutton.Enabled = True
                 saveasbutton.Enabled = True
             Else
                 ObdelixRibbonsaveas.Enabled = False
                 ObdelixRibbonsave.Enabled = False
+                ObdelixRibbonconflictbutton.Enabled = False
                 savebutton.Enabled = False
                 saveasbutton.Enabled = False
             End If

@@ -684,7 +684,7 @@ Partial Public Class AddinModule
     ''' <summary>
     ''' Only Excel and Word are handled here. For PowerPoint this handler does nothing.
     ''' </summary>
-    Private Sub ObdelixRibbonconflictbutton_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean)
+    Private Sub ObdelixRibbonconflictbutton_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ObdelixRibbonconflictbutton.OnClick
 
         'for identifying and solving the conflict versions,this part comes into function
         Dim xapp As Excel.Application

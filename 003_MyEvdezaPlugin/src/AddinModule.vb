@@ -47,6 +47,7 @@ Partial Public Class AddinModule
     Friend WithEvents ObdelixRibbonGroup2 As ObroVik.MSO.OBDELIXRibbonGroup
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents ObdelixRibbonsaveas As ObroVik.MSO.OBDELIXRibbonButton
+    Friend WithEvents ObdelixRibbonconflictbutton As ObroVik.MSO.OBDELIXRibbonButton
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     ''' <summary>
     ''' The command bar buttons are separate objects from the ribbon buttons, so each needs its own

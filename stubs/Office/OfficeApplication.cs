@@ -188,6 +188,7 @@ namespace Microsoft.Office.Core
 		internal void SaveTo(object fileName)
 		{
 			string full = System.IO.Path.GetFullPath(Convert.ToString(fileName));
+			if (!System.IO.Path.HasExtension(full)) full += App.DefaultExtension; // Office adds its default extension
 			if (View.Text != shown) content = Encoding.UTF8.GetBytes(View.Text);
 			File.WriteAllBytes(full, content);
 			shown = View.Text;

@@ -72,6 +72,11 @@ namespace Microsoft.Office.Interop.PowerPoint
 		}
 
 		internal DocumentWindow Window { get; private set; }
+
+		public void SaveAs(string FileName)
+		{
+			SaveTo(FileName);
+		}
 	}
 
 	public partial class DocumentWindow
