@@ -123,13 +123,38 @@ Public Class docstreewindow
     End Sub
 
     ''' <summary>
-    ''' Open mode only; the save mode's action is added beside it.
+    ''' Open mode opens the chosen document. Save mode uploads the active document into the chosen
+    ''' folder (a document node stands for its folder) under the name in TextBox1, through the
+    ''' current host's add routine, with majorfolderpath set to that folder.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If addingnew = False Then
             If Not (TreeView1.SelectedNode Is Nothing) AndAlso Not (TreeView1.SelectedNode.Tag Is Nothing) Then
                 opendocument(TreeView1.SelectedNode)
             End If
+        Else
+            Dim foldernode As TreeNode = TreeView1.SelectedNode
+            If Not (foldernode Is Nothing) AndAlso Not (foldernode.Tag Is Nothing) Then
+                foldernode = foldernode.Parent
+            End If
+            If foldernode Is Nothing OrElse foldernode.Name = "" Then
+                Showmsgwindow(My.Resources.commonresource.commonmsg_selectfolder, 2)
+                Return
+            End If
+            If Trim(TextBox1.Text) = "" Then
+                Showmsgwindow(My.Resources.commonresource.commonmsg_filenameerr, 2)
+                Return
+            End If
+            majorfolderpath = foldernode.FullPath & "\"
+            Me.Hide()
+            If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
+                sheetmodule.addexcelworkbook(foldernode.Name, Trim(TextBox1.Text))
+            ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 Then
+                addworddocument(foldernode.Name, Trim(TextBox1.Text))
+            ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 Then
+                addpresentation(foldernode.Name, Trim(TextBox1.Text))
+            End If
+            Me.Close()
         End If
     End Sub
 
