@@ -109,7 +109,7 @@ Module loginmodule
         End If
         If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 And Not objaddin.ObdelixExcelTaskPanesCollectionItem3.TaskPaneInstance Is Nothing Then
             custompanewindow = objaddin.ObdelixExcelTaskPanesCollectionItem3.TaskPaneInstance
-        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 And Not objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance Is Nothing Then
+        ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 AndAlso Not objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance Is Nothing Then
             wordcustompanewindow = objaddin.ObdelixWordTaskPanesCollectionItem2.CurrentTaskPaneInstance
         ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 And Not objaddin.ObdelixPowerPointTaskPanesCollectionItem1.TaskPaneInstance Is Nothing Then
             powercustompanewindow = objaddin.ObdelixPowerPointTaskPanesCollectionItem1.TaskPaneInstance

@@ -262,7 +262,7 @@ Module sheetmodule
                     ' An exact match on both book name and Location means the active workbook is
                     ' the downloaded book itself. The ElseIf below matches the "~" conflict copy
                     ' by comparing with every "~" removed.
-                    If StrComp(objexcelprocess.ActiveWorkbook.Name, Trim(xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText), CompareMethod.Text) = 0 And StrComp(tempname, Trim(xmlelem.ChildNodes(i).Attributes.Item("Location").InnerText), CompareMethod.Text) = 0 Then
+                    If StrComp(objexcelprocess.ActiveWorkbook.Name, Trim(xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText), CompareMethod.Text) = 0 And StrComp(tempname, Trim(xmlelem.ChildNodes(i).Attributes("Location").InnerText), CompareMethod.Text) = 0 Then
                         workbookname = xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText
                         If Not (xmlelem.ChildNodes(i).SelectSingleNode("book_id") Is Nothing) Then
                             bookid = xmlelem.ChildNodes(i).SelectSingleNode("book_id").InnerText
@@ -323,7 +323,7 @@ Module sheetmodule
                         End If
                         samename = True
                         Exit For
-                    ElseIf StrComp(Replace(objexcelprocess.ActiveWorkbook.Name, "~", ""), Trim(xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText), CompareMethod.Text) = 0 And StrComp(Replace(tempname, "~", ""), Trim(xmlelem.ChildNodes(i).Attributes.Item("Location").InnerText), CompareMethod.Text) = 0 Then
+                    ElseIf StrComp(Replace(objexcelprocess.ActiveWorkbook.Name, "~", ""), Trim(xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText), CompareMethod.Text) = 0 And StrComp(Replace(tempname, "~", ""), Trim(xmlelem.ChildNodes(i).Attributes("Location").InnerText), CompareMethod.Text) = 0 Then
                         samename = False
                         workbookname = xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText
                         If Not (xmlelem.ChildNodes(i).SelectSingleNode("book_id") Is Nothing) Then
