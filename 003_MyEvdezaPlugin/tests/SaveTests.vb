@@ -137,7 +137,7 @@ Public Class SaveTests
         Assert.Equal("new text", File.ReadAllText(Path.Combine(doc, "1.0")))
         Dim local = osxlsdocusername & "My Folders\" & folder & "\" & name
         Assert.Equal("new text", File.ReadAllText(local))
-        Assert.Equal(Path.GetFullPath(local), ActiveName(host))
+        Assert.Equal(Path.GetFullPath(local), Path.GetFullPath(ActiveName(host)))
         Dim entry = MapEntry(app, Path.GetFileName(doc))
         Assert.Equal("1.0", entry("docversion").InnerText)
         Assert.Equal(Path.GetFullPath(local), Path.GetFullPath(entry.GetAttribute("Location")))
@@ -222,15 +222,15 @@ Public Class SaveTests
     <InlineData("powerpoint")>
     Public Sub SaveOfAnUnsavedDocumentOpensTheSaveAsTree(app As String)
         Dim host = StartSignedIn(app)
-        Dim tree As docstreewindow = Nothing
+        Dim savemode As Boolean
         OnNextDialog(Sub(f)
-                         tree = f
+                         Dim tree = CType(f, docstreewindow)
+                         savemode = tree.Button1.Enabled AndAlso tree.TextBox1.Visible AndAlso tree.Labeldest.Visible AndAlso addingnew
                          f.Close()
                      End Sub)
 
         ClickControl(RibbonButton(host, Res.ribbon_save))
 
-        Assert.True(addingnew)
-        Assert.True(tree.Button1.Enabled AndAlso tree.TextBox1.Visible AndAlso tree.Labeldest.Visible)
+        Assert.True(savemode)
     End Sub
 End Class
