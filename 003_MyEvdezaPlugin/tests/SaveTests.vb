@@ -47,9 +47,9 @@ Public Class SaveTests
                                    dialog.Close()
                                End Sub
         timer.Start()
-        ' The sign-in and the recent list read their replies to the end but never close them. Mono keeps such a
-        ' connection taken (at the default two per server), where .NET Framework hands it back once read.
-        System.Net.ServicePointManager.DefaultConnectionLimit = 16
+        ' The add-in reads most replies to the end but never closes them. Mono keeps such a connection taken (at
+        ' the default two per server), where .NET Framework hands it back once read.
+        System.Net.ServicePointManager.FindServicePoint(New Uri(ServerUrl)).ConnectionLimit = Integer.MaxValue
         Dim host = StartHost(app)
         timer.Dispose()
         SignIn(SidePane(host))
@@ -153,7 +153,7 @@ Public Class SaveTests
         Dim id = Seed(name, "server 1.0")
         Dim host = StartSignedIn(app)
         OpenFromEvdeza(host, id)
-        Dim local = ActiveName(host)
+        Dim local = Path.GetFullPath(ActiveName(host))
         File.WriteAllText(Path.Combine(ServerDoc(id), "1.1"), "server 1.1")
         Edit(host, "local edit")
         Dim shown = Answer(choice)
@@ -170,7 +170,7 @@ Public Class SaveTests
             Assert.False(File.Exists(Path.Combine(ServerDoc(id), "1.2")))
             Assert.Equal("1.0", MapEntry(app, id)("docversion").InnerText)
             Assert.Equal("server 1.1", File.ReadAllText(copy))
-            Assert.Equal(copy, ActiveName(host))
+            Assert.Equal(copy, Path.GetFullPath(ActiveName(host)))
             ' Saving the original again finds the "~" copy: the copy goes and the original is uploaded.
             CallByName(host, If(app = "word", "Documents", "Presentations"), CallType.Get)(name).Activate()
             ClickControl(RibbonButton(host, Res.ribbon_save))
