@@ -47,9 +47,6 @@ Public Class SaveTests
                                    dialog.Close()
                                End Sub
         timer.Start()
-        ' The add-in reads most replies to the end but never closes them. Mono keeps such a connection taken (at
-        ' the default two per server), where .NET Framework hands it back once read.
-        System.Net.ServicePointManager.FindServicePoint(New Uri(ServerUrl)).ConnectionLimit = Integer.MaxValue
         Dim host = StartHost(app)
         timer.Dispose()
         SignIn(SidePane(host))
