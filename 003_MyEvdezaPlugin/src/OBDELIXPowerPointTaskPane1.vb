@@ -1,7 +1,19 @@
 Public Class OBDELIXPowerPointTaskPane1
 
+    ''' <summary>
+    ''' The login panel's Sign In; the add-in's pane variable is this pane, which loginaccounts and
+    ''' the refresh drive.
+    ''' </summary>
     Private Sub Buttonsignin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Buttonsignin.Click
+        powercustompanewindow = Me
         signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
+    End Sub
+
+    Private Sub OBDELIXPowerPointTaskPane1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If gloginsuccess Then
+            powercustompanewindow = Me
+            sidepaneloaded()
+        End If
     End Sub
 
     Private Sub Labelproxysettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labelproxysettings.Click
@@ -10,6 +22,7 @@ Public Class OBDELIXPowerPointTaskPane1
     End Sub
 
     Private Sub Labellogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labellogout.Click
+        powercustompanewindow = Me
         sidelogoutroutine()
     End Sub
 

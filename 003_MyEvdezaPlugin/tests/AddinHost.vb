@@ -1,8 +1,8 @@
 ' The shared fixture of the add-in's tests: on first use it gives this test run its own registry and AppData
 ' folder, starts stubs/EvdezaServer (mono, child process) on a free loopback port with a temp data folder and a
 ' user, registers the add-in as OfficeHost /regserver does and writes the four server settings for each
-' application. StartHost then starts a stand-in application with the add-in loaded, as OfficeHost does; the other
-' helpers find the Evdeza ribbon tab, its buttons, the command bar and the side pane in that host, click controls
+' application. StartHost then starts a stand-in application with the add-in loaded, as OfficeHost does; tests
+' find the Evdeza ribbon tab, its buttons, the command bar and the side pane in that host, click controls
 ' and answer dialogs. Test classes inherit AddinTest, which sets this up and shuts the hosts down after each test.
 Imports System.Diagnostics
 Imports System.IO
@@ -24,6 +24,8 @@ Public Module AddinHost
     Public RunFolder As String
     Public ServerPort As Integer
     Private server As Process
+    ''' <summary>What the server printed: seed lines, then one line per request ("GET path -> 200 ..."), and errors.</summary>
+    Public ReadOnly ServerLog As New List(Of String)
     Private ReadOnly hosts As New Dictionary(Of OfficeApplication, AddinModule)
 
     Public ReadOnly Property ServerUrl As String
@@ -43,7 +45,8 @@ Public Module AddinHost
         If RunFolder IsNot Nothing Then Return
         RunFolder = Path.Combine(Path.GetTempPath(), "evdeza-tests-" & Process.GetCurrentProcess().Id & "-" & Date.Now.Ticks)
         Directory.CreateDirectory(RunFolder)
-        ' Mono keeps HKCU under ~/.mono/registry (no variable moves it) and HKCR/HKLM under MONO_REGISTRY_PATH.
+        ' Mono keeps the registry in files (HKCU under ~/.mono/registry, HOME read at start-up, so no variable moves
+        ' it now; HKCR and HKLM under /etc/mono/registry): both stores go to this run's folder.
         Dim store = GetType(Object).Assembly.GetType("Microsoft.Win32.KeyHandler")
         If store IsNot Nothing Then
             store.GetField("user_store", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Path.Combine(RunFolder, "registry"))
@@ -55,29 +58,46 @@ Public Module AddinHost
         probe.Start()
         ServerPort = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
-        StartServer()
-        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(s, e) StopRun()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) StopRun()
         OfficeHost.Program.RegisterAssembly(GetType(AddinModule).Assembly.Location)
         For Each app In {"word", "excel", "powerpoint"}
             For Each name In {"accountsurl", "docsserver", "sheetserver", "writerserver"}
                 OfficeHost.Program.WriteSetting(app, ProgId, name, ServerUrl)
             Next
         Next
+        ' After the registry's own exit handler (it writes what is still open), so the run folder goes last.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(s, e) StopRun()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) StopRun()
+        StartServer()
     End Sub
 
     ''' <summary>Starts the server with the user and any seed options (see its header); returns its lines before "listening".</summary>
     Private Function StartServer(ParamArray seed As String()) As List(Of String)
         Dim exe = Path.Combine(Path.GetDirectoryName(GetType(AddinHost).Assembly.Location), "EvdezaServer.exe")
         Dim args = String.Join(" ", {"""" & exe & """", "--port", ServerPort.ToString(), "--data", """" & ServerData & """", "--user", TestUser & ":" & TestPassword}.Concat(seed.Select(Function(a) """" & a & """")))
-        server = Process.Start(New ProcessStartInfo("mono", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        server = New Process With {.StartInfo = New ProcessStartInfo("mono", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}}
         Dim lines As New List(Of String)
-        Dim line = server.StandardOutput.ReadLine()
-        While line IsNot Nothing AndAlso Not line.StartsWith("EvdezaServer listening")
-            lines.Add(line)
-            line = server.StandardOutput.ReadLine()
-        End While
-        If line Is Nothing Then Throw New InvalidOperationException("EvdezaServer did not start: " & String.Join(" ", lines) & server.StandardError.ReadToEnd())
+        Dim ready As New Threading.ManualResetEvent(False)
+        Dim listening = False
+        AddHandler server.OutputDataReceived, Sub(s, e)
+                                                  If e.Data Is Nothing Then ready.Set() : Return
+                                                  SyncLock ServerLog
+                                                      ServerLog.Add(e.Data)
+                                                  End SyncLock
+                                                  If listening Then Return
+                                                  listening = e.Data.StartsWith("EvdezaServer listening")
+                                                  If listening Then ready.Set() Else lines.Add(e.Data)
+                                              End Sub
+        AddHandler server.ErrorDataReceived, Sub(s, e)
+                                                 If e.Data Is Nothing Then Return
+                                                 SyncLock ServerLog
+                                                     ServerLog.Add(e.Data)
+                                                 End SyncLock
+                                             End Sub
+        server.Start()
+        server.BeginOutputReadLine()
+        server.BeginErrorReadLine()
+        ready.WaitOne(30000)
+        If Not listening Then Throw New InvalidOperationException("EvdezaServer did not start: " & String.Join(" ", ServerLog))
         Return lines
     End Function
 
