@@ -104,9 +104,6 @@ namespace OfficeHost
 		/// </summary>
 		public static OfficeApplication Start(string app, string file)
 		{
-			// .NET Framework hands a connection back once its reply has been read to the end; Mono keeps it until the
-			// reply is closed, and the add-in closes few of its replies, so Mono's two per server would soon run out.
-			System.Net.ServicePointManager.DefaultConnectionLimit = int.MaxValue;
 			OfficeApplication application = CreateApplication(app);
 			LoadAddins(application, AppKeyName(app));
 			if (file != null) application.OpenInPlaceOfNew(file);
