@@ -35,9 +35,8 @@ Public Class SaveTests
         ClickControl(FindControl(Of Button)(form, "Buttonsignin"))
     End Sub
 
-    ''' <summary>Starts the host and signs in through the pane. A host that activates before its pane exists shows
-    ''' the login dialog, which cannot sign in without the pane (loginaccounts shows its progress there): it is
-    ''' closed.</summary>
+    ''' <summary>Starts the host and signs in through the pane; the login dialog a host shows when it activates
+    ''' before its pane exists is closed.</summary>
     Private Function StartSignedIn(app As String) As OfficeApplication
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub(s, e)
