@@ -11,12 +11,6 @@ Public Class SignInTests
     Inherits AddinTest
     Implements IDisposable
 
-    Shared Sub New()
-        ' The plugin reads its replies to the end but never closes them. Mono keeps such a connection taken (at the
-        ' default two per server), where .NET Framework hands it back once read.
-        ServicePointManager.DefaultConnectionLimit = 1000
-    End Sub
-
     ''' <summary>The other tests start signed out: no credentials stay remembered.</summary>
     Public Shadows Sub Dispose() Implements IDisposable.Dispose
         MyBase.Dispose()
