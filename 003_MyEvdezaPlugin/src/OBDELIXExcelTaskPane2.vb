@@ -1,3 +1,11 @@
 Public Class OBDELIXExcelTaskPane2
 
+    Private Sub DataGridView1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
+        sharegriddeleteclick(DataGridView1, e, "Excel")
+    End Sub
+
+    Private Sub Labeladdzoho_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Labeladdzoho.Click
+        addtoevdezaclick("Excel")
+    End Sub
+
 End Class
