@@ -1,5 +1,18 @@
 Public Class OBDELIXPowerPointTaskPane1
 
+    Private Sub Buttonsignin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Buttonsignin.Click
+        signinroutine(TextBoxusername.Text, TextBoxpassword.Text, CheckBoxremember.Checked)
+    End Sub
+
+    Private Sub Labelproxysettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labelproxysettings.Click
+        Dim objproxy As New frmproxy
+        objproxy.ShowDialog()
+    End Sub
+
+    Private Sub Labellogout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Labellogout.Click
+        sidelogoutroutine()
+    End Sub
+
     Private Sub DataGridView1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
         sharegriddeleteclick(DataGridView1, e, "Power")
     End Sub
