@@ -432,7 +432,6 @@ Partial Class OBDELIXExcelTaskPane2
         Me.DataGridView3.Name = "DataGridView3"
         Me.DataGridView3.Size = New System.Drawing.Size(272, 418)
         Me.DataGridView3.TabIndex = 28
-        Me.DataGridView3.Visible = False
         '
         'bigrecenticon
         '

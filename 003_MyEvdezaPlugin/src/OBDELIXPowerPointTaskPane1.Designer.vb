@@ -386,7 +386,6 @@ Partial Class OBDELIXPowerPointTaskPane1
         Me.DataGridView3.Name = "DataGridView3"
         Me.DataGridView3.Size = New System.Drawing.Size(272, 418)
         Me.DataGridView3.TabIndex = 24
-        Me.DataGridView3.Visible = False
         '
         'bigrecenticon
         '

@@ -444,7 +444,6 @@ Partial Class OBDELIXWordTaskPane1
         Me.DataGridView3.Name = "DataGridView3"
         Me.DataGridView3.Size = New System.Drawing.Size(272, 418)
         Me.DataGridView3.TabIndex = 29
-        Me.DataGridView3.Visible = False
         '
         'bigrecenticon
         '

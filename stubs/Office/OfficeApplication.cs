@@ -103,13 +103,13 @@ namespace Microsoft.Office.Core
 		{
 			string full = System.IO.Path.GetFullPath(fileName);
 			foreach (OfficeDocument d in Open) {
-				if (string.Equals(d.FullName, full, StringComparison.OrdinalIgnoreCase)) {
+				if (string.Equals(System.IO.Path.GetFullPath(d.FullName), full, StringComparison.OrdinalIgnoreCase)) {
 					d.Activate();
 					return d;
 				}
 			}
 			OfficeDocument doc = CreateDocument();
-			doc.Load(full);
+			doc.Load(full, fileName);
 			Show(doc);
 			return doc;
 		}
@@ -159,13 +159,24 @@ namespace Microsoft.Office.Core
 		public string Path { get; private set; } = "";
 		public string FullName { get { return Path.Length == 0 ? Name : System.IO.Path.Combine(Path, Name); } }
 
-		internal void Load(string fullName)
+		internal void Load(string fullName, string given)
 		{
 			content = File.ReadAllBytes(fullName);
 			shown = Encoding.UTF8.GetString(content);
 			View.Text = shown;
-			Name = System.IO.Path.GetFileName(fullName);
-			Path = System.IO.Path.GetDirectoryName(fullName);
+			Place(given, fullName);
+		}
+
+		/// <summary>
+		/// Name and Path as Office answers them for a file the caller named by a full path: in the caller's form, so
+		/// that Path &amp; "\" &amp; Name is the name it opened or saved (GetFullPath under MONO_IOMAP turns "\" into "/").
+		/// </summary>
+		void Place(string given, string full)
+		{
+			string f = System.IO.Path.IsPathRooted(given) ? given : full;
+			int cut = f.LastIndexOfAny(new[] { '\\', '/' });
+			Name = f.Substring(cut + 1);
+			Path = f.Substring(0, cut);
 		}
 
 		public void Activate()
@@ -191,8 +202,7 @@ namespace Microsoft.Office.Core
 			if (View.Text != shown) content = Encoding.UTF8.GetBytes(View.Text);
 			File.WriteAllBytes(full, content);
 			shown = View.Text;
-			Name = System.IO.Path.GetFileName(full);
-			Path = System.IO.Path.GetDirectoryName(full);
+			Place(Convert.ToString(fileName), full);
 			if (App.ActiveDoc == this) App.MainWindow.Text = Name + " - " + App.Title;
 		}
 
