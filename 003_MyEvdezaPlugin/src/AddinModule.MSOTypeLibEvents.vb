@@ -236,7 +236,7 @@ Partial Public Class AddinModule
                     ' throws into the outer Catch. If no map entry matched, bookid and servicetype
                     ' are Nothing, and the upload tests below then fail.
                     For book_find_loop1 = 0 To newsharedxmlelem.ChildNodes.Count - 1
-                        If (StrComp(newsharedxmlelem.ChildNodes(book_find_loop1).Attributes.Item("bookid").InnerText, bookid, vbTextCompare) = 0) Then
+                        If (StrComp(newsharedxmlelem.ChildNodes(book_find_loop1).Attributes("bookid").InnerText, bookid, vbTextCompare) = 0) Then
                             fins = True
                             Exit For
                         End If
@@ -437,7 +437,7 @@ Partial Public Class AddinModule
                             For book_find_loop1 = 0 To xmlupdateelem.ChildNodes.Count - 1
                                 ' Every cache element with a matching bookid is shown, so
                                 ' duplicate elements produce duplicate rows.
-                                If StrComp(xmlupdateelem.ChildNodes(book_find_loop1).Attributes.Item("bookid").InnerText, bookid, vbTextCompare) = 0 Then
+                                If StrComp(xmlupdateelem.ChildNodes(book_find_loop1).Attributes("bookid").InnerText, bookid, vbTextCompare) = 0 Then
                                     For k = 0 To xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readonly").Count - 1
                                         temp1 = xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readonly").Item(k).InnerText
                                         ' Cached rows are tagged "zw" in the last column, while

@@ -103,7 +103,7 @@ namespace Microsoft.Office.Core
 		{
 			string full = System.IO.Path.GetFullPath(fileName);
 			foreach (OfficeDocument d in Open) {
-				if (string.Equals(System.IO.Path.GetFullPath(d.FullName), full, StringComparison.OrdinalIgnoreCase)) {
+				if (string.Equals(d.FullName, full, StringComparison.OrdinalIgnoreCase)) {
 					d.Activate();
 					return d;
 				}
@@ -157,7 +157,7 @@ namespace Microsoft.Office.Core
 
 		public string Name { get; internal set; }
 		public string Path { get; private set; } = "";
-		public string FullName { get { return Path.Length == 0 ? Name : System.IO.Path.Combine(Path, Name); } }
+		public string FullName { get { return Path.Length == 0 ? Name : System.IO.Path.GetFullPath(System.IO.Path.Combine(Path, Name)); } }
 
 		internal void Load(string fullName, string given)
 		{
@@ -173,10 +173,8 @@ namespace Microsoft.Office.Core
 		/// </summary>
 		void Place(string given, string full)
 		{
-			string f = System.IO.Path.IsPathRooted(given) ? given : full;
-			int cut = f.LastIndexOfAny(new[] { '\\', '/' });
-			Name = f.Substring(cut + 1);
-			Path = f.Substring(0, cut);
+			Name = System.IO.Path.GetFileName(full);
+			Path = System.IO.Path.IsPathRooted(given) ? given.Substring(0, given.LastIndexOfAny(new[] { '\\', '/' })) : System.IO.Path.GetDirectoryName(full);
 		}
 
 		public void Activate()
