@@ -76,6 +76,16 @@ Public Class PaneTests
         Pump()
     End Sub
 
+    ''' <summary>Stores a file as owner's document (sheet and writer names lose the extension) shared to each "user:permission"; returns its id.</summary>
+    Private Function SeedDoc(owner As String, servicetype As String, file As String, ParamArray shares As String()) As String
+        Dim seedfile = Path.Combine(RunFolder, "seed", file)
+        Directory.CreateDirectory(Path.GetDirectoryName(seedfile))
+        IO.File.WriteAllText(seedfile, owner & "'s " & file)
+        Dim servername = If(servicetype = "upload", file, Path.GetFileNameWithoutExtension(file))
+        Dim seed = {"--user", "bob:pw", "--doc", owner & ":folder:" & servicetype & ":" & seedfile}.Concat(shares.SelectMany(Function(u) {"--share", owner & ":" & servername & ":" & u}))
+        Return SeedServer(seed.ToArray())(0).Split(" "c)(1)
+    End Function
+
     Private Function ServerShares(id As String) As String
         Dim file = Directory.GetFiles(ServerData, "shares", SearchOption.AllDirectories).Single(Function(f) Path.GetFileName(Path.GetDirectoryName(f)) = id)
         Return IO.File.ReadAllText(file)
@@ -83,16 +93,11 @@ Public Class PaneTests
 
     ' One own document per host, in the share-list reply of its service: sheet (R4), writer (R5), docs (R6).
     <Theory>
-    <InlineData("excel", "zohosheet", "Ledger.xlsx", "Ledger.xlsx", "Own WorkBook")>
-    <InlineData("word", "zw", "Memo.docx", "Memo.docx", "Own Document")>
-    <InlineData("powerpoint", "upload", "Talk.pptx", "Talk.pptx", Nothing)>
-    Public Sub ThePaneFollowsSignInAndTheDocumentAndListsItsSharesUntilOneIsCancelled(app As String, servicetype As String, file As String, docname As String, doctype As String)
-        Dim seedfile = Path.Combine(RunFolder, "seed", file)
-        Directory.CreateDirectory(Path.GetDirectoryName(seedfile))
-        IO.File.WriteAllText(seedfile, "content of " & file)
-        Dim id = SeedServer("--doc", TestUser & ":folder:" & servicetype & ":" & seedfile,
-                            "--share", TestUser & ":" & Path.GetFileNameWithoutExtension(file) & If(servicetype = "upload", Path.GetExtension(file), "") & ":bob:readonly",
-                            "--share", TestUser & ":" & Path.GetFileNameWithoutExtension(file) & If(servicetype = "upload", Path.GetExtension(file), "") & ":dave:readwrite")(0).Split(" "c)(1)
+    <InlineData("excel", "zohosheet", "Ledger.xlsx", "Own WorkBook")>
+    <InlineData("word", "zw", "Memo.docx", "Own Document")>
+    <InlineData("powerpoint", "upload", "Talk.pptx", Nothing)>
+    Public Sub ThePaneFollowsSignInAndTheDocumentAndListsItsSharesUntilOneIsCancelled(app As String, servicetype As String, file As String, doctype As String)
+        Dim id = SeedDoc(TestUser, servicetype, file, "bob:readonly", "dave:readwrite")
         Dim host = StartHost(app)
         Assert.Equal({"Panellogininfo"}, PanelsShown(host))
 
@@ -102,11 +107,11 @@ Public Class PaneTests
 
         OpenFromEvdeza(app, id, "mydocs", "My Folders")
         Assert.Equal({"Panelworkbookinfo", "Panelrecentdoc", "Panelshareinfo", "Panel1"}, PanelsShown(host))
-        Assert.Equal(docname, LabelText(host, "Labelwbnamevalue"))
+        Assert.Equal(file, LabelText(host, "Labelwbnamevalue"))
         Assert.Equal(TestUser, LabelText(host, "Labelauthorvalue"))
         If doctype IsNot Nothing Then Assert.Equal(doctype, LabelText(host, "Labeldoctypevalue"))
         ' The active document is in the recent list (its BlueViolet mark does not survive Mono's shared row style).
-        Assert.Contains(docname, PaneGrid(host, "DataGridView2").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)))
+        Assert.Contains(file, PaneGrid(host, "DataGridView2").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)))
         Assert.Equal({"bob ReadOnly", "dave ReadWrite"}, Shares(host))
 
         ' share.xml keeps the list and the next activation reads it from there, not from the server.
@@ -134,11 +139,7 @@ Public Class PaneTests
     <InlineData("word", "zw", "Draft.docx", "Shared to me")>
     <InlineData("powerpoint", "upload", "Pitch.pptx", Nothing)>
     Public Sub ADocumentSharedToTheUserShowsItsAuthorAndReadOnlyBlocksSave(app As String, servicetype As String, file As String, doctype As String)
-        Dim seedfile = Path.Combine(RunFolder, "seed", file)
-        Directory.CreateDirectory(Path.GetDirectoryName(seedfile))
-        IO.File.WriteAllText(seedfile, "bob's " & file)
-        Dim docname = If(servicetype = "upload", file, Path.GetFileNameWithoutExtension(file))
-        Dim id = SeedServer("--user", "bob:pw", "--doc", "bob:folder:" & servicetype & ":" & seedfile, "--share", "bob:" & docname & ":" & TestUser & ":readonly")(0).Split(" "c)(1)
+        Dim id = SeedDoc("bob", servicetype, file, TestUser & ":readonly")
         Dim host = StartHost(app)
         SignIn(host)
 
