@@ -24,26 +24,26 @@ namespace OfficeHost
 		static readonly Dictionary<OfficeApplication, List<object>> loaded = new Dictionary<OfficeApplication, List<object>>();
 		static readonly List<string> addinFolders = new List<string>();
 
+		/// <summary>
+		/// An add-in's own references are found in its folder whatever version they ask for, as the runtime does for a
+		/// COM add-in it loads by CodeBase (the add-in's binding redirects do not reach the host's process).
+		/// </summary>
 		static Program()
 		{
-			AppDomain.CurrentDomain.AssemblyResolve += ResolveFromAddinFolders;
-		}
-
-		/// <summary>Finds an add-in's dependencies beside it (the folder of its CodeBase), as Office's loading does.</summary>
-		static Assembly ResolveFromAddinFolders(object sender, ResolveEventArgs e)
-		{
-			string file = new AssemblyName(e.Name).Name + ".dll";
-			foreach (string folder in addinFolders.ToArray()) {
-				if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
-			}
-			return null;
+			AppDomain.CurrentDomain.AssemblyResolve += (s, e) => {
+				string file = new AssemblyName(e.Name).Name + ".dll";
+				foreach (string folder in addinFolders.ToArray()) {
+					if (File.Exists(Path.Combine(folder, file))) return Assembly.LoadFrom(Path.Combine(folder, file));
+				}
+				return null;
+			};
 		}
 
 		static Assembly LoadAddinAssembly(string path)
 		{
-			Assembly asm = Assembly.LoadFrom(path);
-			if (!addinFolders.Contains(Path.GetDirectoryName(path))) addinFolders.Add(Path.GetDirectoryName(path));
-			return asm;
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
 		}
 
 		[STAThread]
@@ -229,7 +229,7 @@ namespace OfficeHost
 
 		public static void RegisterAssembly(string path)
 		{
-			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				string progId = Marshal.GenerateProgIdForType(t);
 				string clsid = "{" + Marshal.GenerateGuidForType(t).ToString().ToUpperInvariant() + "}";
@@ -255,7 +255,7 @@ namespace OfficeHost
 
 		public static void UnregisterAssembly(string path)
 		{
-			Assembly asm = LoadAddinAssembly(Path.GetFullPath(path));
+			Assembly asm = LoadAddinAssembly(path);
 			foreach (Type t in ComClasses(asm)) {
 				CallRegistrationFunctions(t, typeof(ComUnregisterFunctionAttribute));
 				Registry.ClassesRoot.DeleteSubKeyTree(Marshal.GenerateProgIdForType(t), false);
