@@ -103,7 +103,7 @@ namespace Microsoft.Office.Core
 		{
 			string full = System.IO.Path.GetFullPath(fileName);
 			foreach (OfficeDocument d in Open) {
-				if (string.Equals(d.FullName, full, StringComparison.OrdinalIgnoreCase)) {
+				if (string.Equals(System.IO.Path.GetFullPath(d.FullName), full, StringComparison.OrdinalIgnoreCase)) {
 					d.Activate();
 					return d;
 				}
@@ -196,11 +196,13 @@ namespace Microsoft.Office.Core
 
 		internal void SaveTo(object fileName)
 		{
-			string full = System.IO.Path.GetFullPath(Convert.ToString(fileName));
+			string given = Convert.ToString(fileName);
+			if (!System.IO.Path.HasExtension(given.Replace('\\', '/'))) given += App.DefaultExtension; // Office adds its default extension
+			string full = System.IO.Path.GetFullPath(given);
 			if (View.Text != shown) content = Encoding.UTF8.GetBytes(View.Text);
 			File.WriteAllBytes(full, content);
 			shown = View.Text;
-			Place(Convert.ToString(fileName), full);
+			Place(given, full);
 			if (App.ActiveDoc == this) App.MainWindow.Text = Name + " - " + App.Title;
 		}
 
