@@ -2370,7 +2370,7 @@ Module commonmodule
                     docdom.Save(oslogusername & "presentlist.xml")
                     For i = 0 To documentroot.ChildNodes.Count - 1
                         If i = 6 Then
-                            Dim childnode As XmlNode = documentroot.ChildNodes.Item(i)
+                            Dim childnode As XmlNode = documentroot.ChildNodes.Item(0)
                             documentroot.RemoveChild(childnode)
                             docdom.Save(oslogusername & "presentlist.xml")
                         End If
