@@ -1492,8 +1492,8 @@ Module commonmodule
                     AddChild(docdom, getresourceelem, "servicetype", sertype)
                     docdom.Save(oslogusername & "wblist.xml")
                     For i = 0 To documentroot.ChildNodes.Count - 1
-                        If i = 0 Then
-                            Dim childnode As XmlNode = documentroot.ChildNodes.Item(i)
+                        If i = 6 Then
+                            Dim childnode As XmlNode = documentroot.ChildNodes.Item(0)
                             documentroot.RemoveChild(childnode)
                             docdom.Save(oslogusername & "wblist.xml")
                         End If
@@ -1691,8 +1691,8 @@ Module commonmodule
                 AddChild(docdom, getresourceelem, "servicetype", sertype)
                 docdom.Save(oslogusername & "doclist.xml")
                 For i = 0 To documentroot.ChildNodes.Count - 1
-                    If i = 0 Then
-                        Dim childnode As XmlNode = documentroot.ChildNodes.Item(i)
+                    If i = 6 Then
+                        Dim childnode As XmlNode = documentroot.ChildNodes.Item(0)
                         documentroot.RemoveChild(childnode)
                         docdom.Save(oslogusername & "doclist.xml")
                     End If
