@@ -138,7 +138,8 @@ Public Module AddinHost
         Return hosts(host)
     End Function
 
-    ''' <summary>Quits each started host as Office does; the next start is a new Office process, signed out.</summary>
+    ''' <summary>Quits each started host as Office does; the next start is a new Office process, signed out and with no
+    ''' listing fetched.</summary>
     Public Sub ShutdownHosts()
         For Each host In hosts.Keys.ToList()
             OfficeHost.Program.Shutdown(host)
@@ -146,6 +147,7 @@ Public Module AddinHost
         Next
         hosts.Clear()
         gloginsuccess = False
+        sidedocumentstring = ""
         Pump()
     End Sub
 

@@ -11,11 +11,6 @@ Imports Res = MyEvdezaPlugin.My.Resources.commonresource
 Public Class PaneTests
     Inherits AddinTest
 
-    Public Sub New()
-        ' Each host is an Office process of its own, which starts with no listing fetched.
-        sidedocumentstring = ""
-    End Sub
-
     Private Shared ReadOnly PanelNames As String() = {"Panellogininfo", "Panelbigrecent", "Panelworkbookinfo", "Panelrecentdoc", "Panelshareinfo", "Panel1"}
 
     ''' <summary>The pane's panels that are shown.</summary>
