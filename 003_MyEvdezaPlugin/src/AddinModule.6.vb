@@ -321,7 +321,7 @@ Partial Public Class AddinModule
     ''' This handler acts only when signed in (non-empty ticket). Otherwise the click does nothing
     ''' and shows no message.
     ''' </summary>
-    Private Sub ObdelixRibbonsaveas_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ObdelixRibbonsaveas.OnClick
+    Friend Sub ObdelixRibbonsaveas_OnClick(ByVal sender As Object, ByVal control As IRibbonControl, ByVal pressed As Boolean) Handles ObdelixRibbonsaveas.OnClick
 
         'Saving the file initiates from here
         Dim filename As String

@@ -38,7 +38,7 @@ Public Class OBDELIXPowerPointTaskPane1
     End Sub
 
     Private Sub DataGridView1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
-        sharegriddeleteclick(DataGridView1, e, "Power")
+        sharegriddeleteclick(DataGridView1, e)
     End Sub
 
 End Class

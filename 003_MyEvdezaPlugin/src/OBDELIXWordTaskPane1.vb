@@ -38,11 +38,12 @@ Public Class OBDELIXWordTaskPane1
     End Sub
 
     Private Sub DataGridView1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
-        sharegriddeleteclick(DataGridView1, e, "Word")
+        sharegriddeleteclick(DataGridView1, e)
     End Sub
 
     Private Sub Labeladdzoho_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Labeladdzoho.Click
-        addtoevdezaclick("Word")
+        ' As the ribbon's Save As opens it.
+        CType(ObroVik.MSO.OBDELIXAddinModule.CurrentInstance, AddinModule).ObdelixRibbonsaveas_OnClick(Nothing, Nothing, False)
     End Sub
 
 End Class

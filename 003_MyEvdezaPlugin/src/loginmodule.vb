@@ -102,7 +102,7 @@ Module loginmodule
         End If
     End Sub
 
-    Private Sub sidecontrolroutine(ByVal objaddin As AddinModule)
+    Public Sub sidecontrolroutine(ByVal objaddin As AddinModule)
         If StrComp(typeofobject, "Excel", CompareMethod.Text) = 0 Then
             objaddin.excelsidecontrolwindowload("")
         ElseIf StrComp(typeofobject, "Word", CompareMethod.Text) = 0 Then
