@@ -628,7 +628,7 @@ Module commonmodule
                 End If
                 DocEncryptAuthID = ""
                 AddChild(xmldom, newnode, "location", updatetimeid)
-                AddChild(xmldom, newnode, "sharedtype", CStr(documentsharetype))
+                AddChild(xmldom, newnode, "sharedtype", CStr(presentationsharetype))
                 AddChild(xmldom, newnode, "extension", "doc")
                 AddChild(xmldom, newnode, "docversion", docversion)
                 AddChild(xmldom, newnode, "permission", permission)

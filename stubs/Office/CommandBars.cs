@@ -3,6 +3,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Windows.Forms;
 
 namespace Microsoft.Office.Core
@@ -120,12 +121,21 @@ namespace Microsoft.Office.Core
 			this.owner = owner;
 		}
 
-		public string Caption { get { return Item.Text; } set { Item.Text = value; } }
+		public string Caption { get { return Item.Text; } set { Item.Text = value; Fit(); } }
 		public string Tag { get; set; }
 		public string TooltipText { get { return Item.ToolTipText; } set { Item.ToolTipText = value; } }
 		public bool Enabled { get { return Item.Enabled; } set { Item.Enabled = value; } }
 		/// <summary>Kept apart from the item's Visible, which reads false while the bar is not shown.</summary>
-		public bool Visible { get { return Item.Available; } set { Item.Available = value; } }
+		public bool Visible { get { return Item.Available; } set { Item.Available = value; Fit(); } }
+
+		/// <summary>Sizes the bar to its visible buttons and redraws it: under Mono a bar keeps its first width.</summary>
+		void Fit()
+		{
+			ToolStrip strip = Item.Owner;
+			if (strip == null) return;
+			strip.Width = strip.GetPreferredSize(Size.Empty).Width;
+			strip.Invalidate();
+		}
 
 		public void Delete(object Temporary = null)
 		{

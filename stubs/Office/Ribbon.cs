@@ -42,7 +42,7 @@ namespace Microsoft.Office.Core
 				Track(tab, page);
 				foreach (XmlElement group in Elements(tab, "group")) {
 					GroupBox box = new GroupBox { Name = Attr(group, "id"), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink };
-					FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, WrapContents = false };
+					FlowLayoutPanel buttons = new FlowLayoutPanel { Location = box.DisplayRectangle.Location, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false };
 					box.Controls.Add(buttons);
 					page.Controls[0].Controls.Add(box);
 					Track(group, box);
