@@ -207,6 +207,14 @@ Public Module AddinHost
         Return root.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
+    ''' <summary>Signs in as the test user through the login panel of form (a side pane or the login dialog); the sign-in succeeds.</summary>
+    Public Sub SignIn(form As Control)
+        FindControl(Of TextBox)(form, "TextBoxusername").Text = TestUser
+        FindControl(Of TextBox)(form, "TextBoxpassword").Text = TestPassword
+        ClickControl(FindControl(Of Button)(form, "Buttonsignin"))
+        Assert.True(gloginsuccess)
+    End Sub
+
     ''' <summary>Clicks as a user does: a command-bar button (when enabled and visible), a button, or any other control (its Click).</summary>
     Public Sub ClickControl(control As Object)
         If TypeOf control Is CommandBarButton Then

@@ -35,15 +35,6 @@ Public Class PaneTests
         Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "zohooffice", TestUser, "share.xml")
     End Function
 
-    ''' <summary>Signs in through the pane's login panel.</summary>
-    Private Sub SignIn(host As OfficeApplication)
-        Dim pane = SidePane(host)
-        FindControl(Of TextBox)(pane, "TextBoxusername").Text = TestUser
-        FindControl(Of TextBox)(pane, "TextBoxpassword").Text = TestPassword
-        ClickControl(FindControl(Of Button)(pane, "Buttonsignin"))
-        Assert.True(gloginsuccess)
-    End Sub
-
     ''' <summary>Opens a server document as the documents window does: its listing, then the host's routine with callingfrom "main".</summary>
     Private Sub OpenFromEvdeza(app As String, id As String, doctype As String, folder As String)
         Call New docstreewindow().filldocstree()
@@ -96,7 +87,7 @@ Public Class PaneTests
         Dim host = StartHost(app)
         Assert.Equal({"Panellogininfo"}, PanelsShown(host))
 
-        SignIn(host)
+        SignIn(SidePane(host))
         Assert.Equal({"Panelbigrecent"}, PanelsShown(host))
         Assert.True(FindControl(Of Label)(SidePane(host), "Labellogout").Visible)
 
@@ -136,7 +127,7 @@ Public Class PaneTests
     Public Sub ADocumentSharedToTheUserShowsItsAuthorAndReadOnlyBlocksSave(app As String, servicetype As String, file As String, doctype As String)
         Dim id = SeedDoc("bob", servicetype, file, TestUser & ":readonly")
         Dim host = StartHost(app)
-        SignIn(host)
+        SignIn(SidePane(host))
 
         OpenFromEvdeza(app, id, "sharedtomedocs", "Shared to me")
 
@@ -154,7 +145,7 @@ Public Class PaneTests
     <InlineData("word")>
     Public Sub AddToEvdezaOpensTheDocumentsWindowToSave(app As String)
         Dim host = StartHost(app)
-        SignIn(host)
+        SignIn(SidePane(host))
         Dim seen As String = Nothing
         OnNextDialog(Sub(f)
                          seen = f.GetType().Name & " " & addingnew & " " & FindControl(Of Button)(f, "Button1").Text & " " & FindControl(Of TextBox)(f, "TextBox1").Visible

@@ -29,12 +29,6 @@ Public Class SaveTests
         Return map.DocumentElement.SelectSingleNode("*[@workbookid='" & id & "' or @documentid='" & id & "' or @presentid='" & id & "']")
     End Function
 
-    Private Sub SignIn(form As Control)
-        FindControl(Of TextBox)(form, "TextBoxusername").Text = TestUser
-        FindControl(Of TextBox)(form, "TextBoxpassword").Text = TestPassword
-        ClickControl(FindControl(Of Button)(form, "Buttonsignin"))
-    End Sub
-
     ''' <summary>Starts the host and signs in through the pane; the login dialog a host shows when it activates
     ''' before its pane exists is closed.</summary>
     Private Function StartSignedIn(app As String) As OfficeApplication
@@ -49,7 +43,6 @@ Public Class SaveTests
         Dim host = StartHost(app)
         timer.Dispose()
         SignIn(SidePane(host))
-        Assert.True(gloginsuccess)
         Return host
     End Function
 
