@@ -422,8 +422,8 @@ Partial Class OBDELIXPowerPointTaskPane1
         '
         'OBDELIXPowerPointTaskPane1
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+        Me.AutoScroll = False
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(288, 574)
         Me.Controls.Add(Me.Labellogout)

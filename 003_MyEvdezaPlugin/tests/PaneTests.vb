@@ -90,6 +90,8 @@ Public Class PaneTests
         SignIn(SidePane(host))
         Assert.Equal({"Panelbigrecent"}, PanelsShown(host))
         Assert.True(FindControl(Of Label)(SidePane(host), "Labellogout").Visible)
+        ' The pane shows its content whole from its left edge, with nothing to scroll.
+        Assert.Equal(SidePane(host).ClientRectangle, SidePane(host).DisplayRectangle)
 
         OpenFromEvdeza(app, id, "mydocs", "My Folders")
         Assert.Equal({"Panelworkbookinfo", "Panelrecentdoc", "Panelshareinfo", "Panel1"}, PanelsShown(host))
