@@ -697,16 +697,13 @@ namespace ObroVik.PP {
 			return !(this.OBDELIXDragOverMinimizedEvent == null);
 		}
 		internal override void DoAppWindowProcessWM_PARENTNOTIFY(System.IntPtr hwnd, int uMsg, System.IntPtr wParam, System.IntPtr lParam) {
-				// Only a low word of 2 in wParam is handled; the high word is compared with this
-				// pane's app window handle, and on a match the manager hides the pane for that
-				// host.
+				// Only a low word of 2 in wParam is handled; lParam, the destroyed child's handle,
+				// is compared with this pane's app window handle, and on a match the manager
+				// hides the pane for that host.
 				int row = ObroVik.Extensions.WindowsAPI.LOWORD(wParam.ToInt32());
 				if (row == 2) {
-					int col = ObroVik.Extensions.WindowsAPI.HIWORD(wParam.ToInt32());
 					ObroVik.Extensions.AppWindowProperty prop = this.fAppWindowProperty;
-					// The handle comes from the 16-bit high word, so only handles that fit in 16
-					// bits can match.
-					if (prop.WindowHandle == new System.IntPtr(col)) {
+					if (prop.WindowHandle == lParam) {
 						if (this.manager != null) {
 							this.manager.DoHideFormWhenWindowIsDestroyed(prop.HostHandle, hwnd);
 						}

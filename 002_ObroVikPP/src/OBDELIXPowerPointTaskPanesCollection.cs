@@ -65,12 +65,16 @@ namespace ObroVik.PP
 
 		public void Clear()
 		{
-			// Each item's Dispose removes it from this list through ReleaseCollection, which is
-			// what makes Count fall and ends the loop. In design mode the items are only dropped
+			// Each item is removed from this list before it is disposed, so Count falls even
+			// when the item's Collection is a copy. In design mode the items are only dropped
 			// from the list.
 			if (Owner != null && !Owner.DesignModeInternal)
 				while (List.Count > 0)
-					this[0].Dispose();
+				{
+					OBDELIXPowerPointTaskPanesCollectionItem item = this[0];
+					Remove(item);
+					item.Dispose();
+				}
 			base.Clear();
 		}
 

@@ -164,7 +164,7 @@ namespace ObroVik.PP
 
         internal OBDELIXPowerPointTaskPane GetCurrentTaskPaneInstance(EmbeddedFormStates EmbeddedFormState)
 		{
-            IntPtr handle = (IntPtr)WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
+            IntPtr handle = (IntPtr)WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
 
             foreach (OBDELIXPowerPointTaskPane item in TaskPaneInstances)
             {
@@ -567,7 +567,9 @@ namespace ObroVik.PP
                 if (useOfficeThemeForBackground != value)
                 {
                     useOfficeThemeForBackground = value;
-
+                    // In design mode there is no instance cache to update.
+                    if (DesignMode)
+                        return;
                     foreach (OBDELIXPowerPointTaskPane cp in taskPaneInstances)
                     {
                         if (cp != null)

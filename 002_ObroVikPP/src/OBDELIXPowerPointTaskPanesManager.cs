@@ -400,12 +400,12 @@ namespace ObroVik.PP {
 			OBDELIXErrorEventHandler eh = errorHandler;
 			if (null != eh) {
 				try {
-					// A failure inside an error handler goes back into ProcessError, which raises
-					// this event again.
+					// A failure inside an error handler gets the default error handling, not
+					// ProcessError, which would raise this event again.
 					using (new OBDELIXEventRaising("OBDELIXError", EventOptions.LockRegionState)) { eh(this, e); }
 				}
 					catch(Exception exc) {
-						ExceptionManager.ProcessError(exc, this, MethodBase.GetCurrentMethod().ReflectedType.Name + "." + MethodBase.GetCurrentMethod().Name);
+						OBDELIXExceptionManager.DoError(exc, this, MethodBase.GetCurrentMethod().ReflectedType.Name + "." + MethodBase.GetCurrentMethod().Name);
 					}
 			}
 		}
@@ -543,16 +543,11 @@ namespace ObroVik.PP {
 		}
 
 		/// <summary>
-		/// The CreateSubKey chain creates every missing level under HKCU, so this never returns
-		/// null unless the registry call throws. Callers own the returned key and must close it.
+		/// CreateSubKey creates every missing level under HKCU, so this never returns null
+		/// unless the registry call throws. Callers own the returned key and must close it.
 		/// </summary>
 		internal static RegistryKey ObdelixRegistryKey() {
-			RegistryKey Registry = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software")
-				.CreateSubKey("Microsoft")
-				.CreateSubKey("Office")
-				.CreateSubKey("PowerPoint")
-				.CreateSubKey("AddIns")
-				.CreateSubKey(Globals.ADXPPForm);
+			RegistryKey Registry = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\Microsoft\Office\PowerPoint\AddIns\" + Globals.ADXPPForm);
 			return Registry;
 		}
 

@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.Diagnostics;
 using System.Linq;
 using System.Windows.Forms;
@@ -77,6 +78,25 @@ namespace ObroVikPP.Tests
 		}
 
 		[Fact]
+		public void TheActivePowerPointWindowGivesItsPane()
+		{
+			PPTestAddin addin = Start();
+			host.MainWindow.Activate();
+			Assert.Same(Pane(addin), addin.Item.GetCurrentTaskPaneInstance(EmbeddedFormStates.Visible));
+		}
+
+		[Fact]
+		public void ThePaneIsHiddenWhenItsAppWindowIsDestroyed()
+		{
+			TestPane pane = Pane(Start());
+			Control appWindow = pane.Parent;
+			// WM_PARENTNOTIFY: WM_DESTROY in the low word of wParam, the child id in the high word, the child handle in lParam.
+			pane.DoAppWindowProcessWM_PARENTNOTIFY(appWindow.Parent.Handle, 0x210, new IntPtr(2 | (1 << 16)), appWindow.Handle);
+			Assert.False(pane.Visible);
+			Assert.Equal(1, pane.Hidden);
+		}
+
+		[Fact]
 		public void ABeforeShowHandlerCanKeepThePaneHidden()
 		{
 			TestPane.Created = p => p.OBDELIXBeforeTaskPaneShow += (s, e) => p.Hide();
@@ -152,6 +172,15 @@ namespace ObroVikPP.Tests
 		}
 
 		[Fact]
+		public void AnErrorHandlerThatThrowsIsCalledOnce()
+		{
+			PPTestAddin.Setup = a => a.Manager.OBDELIXError += (s, e) => { throw new InvalidOperationException("handler failed"); };
+			PPTestAddin addin = Start();
+			Assert.Null(addin.Item.CreateTaskPaneInstance());
+			Assert.Equal("An instance of OBDELIXPowerPointTaskPane already exists.", addin.Errors.Single());
+		}
+
+		[Fact]
 		public void ASplitterMoveHandlerCanCancelTheMove()
 		{
 			bool cancel = true;
@@ -182,6 +211,44 @@ namespace ObroVikPP.Tests
 			Assert.Equal(OBDELIXPowerPointTaskPanePosition.Right, addin.Item.Position);
 			Assert.Equal(DockStyle.Right, Pane(addin).Dock);
 			Assert.Equal(OBDELIXPowerPointAllowedDropPositions.Left | OBDELIXPowerPointAllowedDropPositions.Right, addin.Item.AllowedDropPositions);
+		}
+
+		[Fact]
+		public void ClearingTheItemsAfterACopyDisposesEachOnce()
+		{
+			PPTestAddin addin = Start();
+			OBDELIXPowerPointTaskPanesCollection copy = addin.Manager.Items.Copy();
+			TestPane pane = Pane(addin);
+			addin.Manager.Items.Clear();
+			Assert.Empty(addin.Manager.Items);
+			Assert.Empty(copy);
+			Assert.True(pane.IsDisposed);
+		}
+
+		[Fact]
+		public void AnItemInADesignerTakesTheThemeSetting()
+		{
+			OBDELIXPowerPointTaskPanesCollectionItem item = new OBDELIXPowerPointTaskPanesCollectionItem(new DesignerContainer());
+			item.UseOfficeThemeForBackground = true;
+			Assert.True(item.UseOfficeThemeForBackground);
+		}
+
+		/// <summary>A container that sites its components in design mode, as a designer does.</summary>
+		class DesignerContainer : Container
+		{
+			protected override ISite CreateSite(IComponent component, string name)
+			{
+				return new DesignerSite { Component = component, Container = this };
+			}
+		}
+
+		class DesignerSite : ISite
+		{
+			public IComponent Component { get; set; }
+			public IContainer Container { get; set; }
+			public bool DesignMode { get { return true; } }
+			public string Name { get; set; }
+			public object GetService(Type serviceType) { return null; }
 		}
 
 		class TraceLines : TraceListener
