@@ -110,6 +110,18 @@ namespace ObroVik.Tests
 		}
 
 		[Fact]
+		public void ClearingTheItemsAfterACopyDisposesEachOnce()
+		{
+			word = WDTestAddin.Start("word", addin);
+			OBDELIXWordTaskPane pane = addin.Item.CurrentTaskPaneInstance;
+			OBDELIXWordTaskPanesCollection copy = addin.Manager.Items.Copy();
+			addin.Manager.Items.Clear();
+			Assert.Empty(addin.Manager.Items);
+			Assert.Empty(copy);
+			Assert.True(pane.IsDisposed);
+		}
+
+		[Fact]
 		public void TheRegionRulesOfTheItemHold()
 		{
 			OBDELIXWordTaskPanesCollectionItem item = new OBDELIXWordTaskPanesCollectionItem();

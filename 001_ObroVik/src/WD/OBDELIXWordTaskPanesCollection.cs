@@ -64,11 +64,13 @@ namespace ObroVik.WD {
             // In design mode items are only dropped from the list and not disposed.
             if (Owner != null && !Owner.DesignModeInternal)
             {
-                // Disposing an item calls ReleaseCollection, which removes it from this list, so
-                // the list shrinks each pass and index 0 always holds the next item.
+                // Each item is removed from this list before it is disposed, so the list shrinks
+                // each pass even when the item's Collection is a copy.
                 while (List.Count > 0)
                 {
-                    this[0].Dispose();
+                    OBDELIXWordTaskPanesCollectionItem item = this[0];
+                    Remove(item);
+                    item.Dispose();
                 }
             }
             base.Clear();
