@@ -75,14 +75,12 @@ Partial Public Class AddinModule
                                 ' Second rule: the stored book_name plus ".xls" equals the
                                 ' workbook name. For example, "Budget" matches "Budget.xls"
                                 ' but not "Budget.xlsx".
+                                ' Only a matching entry gives authorname.
                                 If StrComp(objexcelgetobject.ActiveWorkbook.Name, Trim(xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText & ".xls"), CompareMethod.Text) = 0 Then
                                     resetroutine = xmlelem.ChildNodes(i).SelectSingleNode("book_name").InnerText
-                                End If
-                                ' This runs for every entry that has book_name, matched or
-                                ' not. After the loop authorname holds the authorName of the
-                                ' last such entry.
-                                If Not xmlelem.ChildNodes(i).SelectSingleNode("authorName") Is Nothing Then
-                                    authorname = xmlelem.ChildNodes(i).SelectSingleNode("authorName").InnerText
+                                    If Not xmlelem.ChildNodes(i).SelectSingleNode("authorName") Is Nothing Then
+                                        authorname = xmlelem.ChildNodes(i).SelectSingleNode("authorName").InnerText
+                                    End If
                                 End If
                             End If
                         Next
@@ -246,14 +244,12 @@ Partial Public Class AddinModule
                             If Not xmlelem.ChildNodes(i).SelectSingleNode("document_name_url") Is Nothing Then
                                 ' The stored document_name_url plus ".doc" must equal the
                                 ' document name, ignoring case.
+                                ' Only a matching entry gives authorname.
                                 If StrComp(objwordgetobject.ActiveDocument.Name, Trim(xmlelem.ChildNodes(i).SelectSingleNode("document_name_url").InnerText & ".doc"), CompareMethod.Text) = 0 Then
                                     resetroutine = xmlelem.ChildNodes(i).SelectSingleNode("document_name_url").InnerText
-                                End If
-                                ' This runs for every entry that has document_name_url,
-                                ' matched or not. After the loop authorname holds the
-                                ' authorName of the last such entry.
-                                If Not xmlelem.ChildNodes(i).SelectSingleNode("authorName") Is Nothing Then
-                                    authorname = xmlelem.ChildNodes(i).SelectSingleNode("authorName").InnerText
+                                    If Not xmlelem.ChildNodes(i).SelectSingleNode("authorName") Is Nothing Then
+                                        authorname = xmlelem.ChildNodes(i).SelectSingleNode("authorName").InnerText
+                                    End If
                                 End If
                             End If
                         Next
@@ -454,7 +450,7 @@ Partial Public Class AddinModule
             burl = xmlelem.SelectSingleNode("//methodResponse/save/document_name_url").InnerText
             searchbookname = xmlelem.SelectSingleNode("//methodResponse/save/document_name").InnerText
             searchbookpath = pathname
-            updatedocmapxml(docid, searchbookpath, searchbookname, version, burl, "doc", pathname, docversion, permission, authorname, shareddocvalue)
+            updatedocmapxml(docid, bookname, searchbookpath, version, createdtime, servicetype, "doc", docversion, permission, authorname, shareddocvalue)
 
 
         End If

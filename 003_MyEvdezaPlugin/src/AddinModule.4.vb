@@ -838,7 +838,8 @@ Partial Public Class AddinModule
         Catch ex As System.Exception
 
             ' Errors are shown only at log level "Info"; at any other level they are swallowed
-            ' silently.
+            ' silently. The progress bar is hidden either way.
+            If Not custompanewindow Is Nothing Then custompanewindow.ProgressBar1.Visible = False
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
                 Showmsgwindow("Excel sidecontrol window:" + ex.Message, 1)
                 Showmsgwindow("Excel sidecontrol window:" + ex.StackTrace, 1)

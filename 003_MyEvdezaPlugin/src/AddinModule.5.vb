@@ -97,10 +97,11 @@ Partial Public Class AddinModule
                     Exit Sub
                 End If
 
-                ' A saved document starts on the recent view and switches to the info view only if
-                ' a mapping entry matches. A saved document without a match leaves
-                ' documentpermission and documentsharetype at their previous values.
+                ' A saved document starts on the recent view, editable, and switches to the info
+                ' view only if a mapping entry matches. A saved document without a match leaves
+                ' documentsharetype at its previous value.
                 If ObjMSOWord.ActiveDocument.Path <> "" Then
+                    documentpermission = True
                     recentworddocroutine("", "", "", "")
                     wordcustompanewindow.Panelworkbookinfo.Visible = False
                     wordcustompanewindow.Panelrecentdoc.Visible = False
@@ -279,8 +280,7 @@ Partial Public Class AddinModule
                         End Try
 
                         ' GetResponse and the request stream sit outside the inner Try. A network
-                        ' or HTTP error goes to the outer catch, which also skips hiding the
-                        ' progress bar.
+                        ' or HTTP error goes to the outer catch, which hides the progress bar.
                         Dim myWebResponse As HttpWebResponse = myWebRequest.GetResponse()
                         Dim responseStream As IO.StreamReader = New IO.StreamReader(myWebResponse.GetResponseStream())
                         Dim respdata As String = responseStream.ReadToEnd()
@@ -590,12 +590,12 @@ Partial Public Class AddinModule
                                 If StrComp(updatelogoutelem.ChildNodes(updatelogoutloop).Attributes("bookid").InnerText, bookid, CompareMethod.Text) = 0 Then
                                     For commonj As Integer = 0 To updatelogoutelem.ChildNodes(updatelogoutloop).SelectNodes("readonly").Count - 1
                                         Dim tempreadobnode As String = updatelogoutelem.ChildNodes(updatelogoutloop).SelectNodes("readonly").Item(commonj).InnerText
-                                        wordcustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, tempreadobnode, "ReadOnly", My.Resources.zohoplugin.delete_icon, bookid, "zw")
+                                        wordcustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, tempreadobnode, "ReadOnly", My.Resources.zohoplugin.delete_icon, bookid, "upload")
                                         wordcustompanewindow.Panelshareinfo.Visible = True
                                     Next
                                     For commonj As Integer = 0 To updatelogoutelem.ChildNodes(updatelogoutloop).SelectNodes("readwriteuser").Count - 1
                                         Dim tempreadwritenode As String = updatelogoutelem.ChildNodes(updatelogoutloop).SelectNodes("readwriteuser").Item(commonj).InnerText
-                                        wordcustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, tempreadwritenode, "ReadWrite", My.Resources.zohoplugin.delete_icon, bookid, "zw")
+                                        wordcustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, tempreadwritenode, "ReadWrite", My.Resources.zohoplugin.delete_icon, bookid, "upload")
                                         wordcustompanewindow.Panelshareinfo.Visible = True
                                     Next
                                 End If
@@ -610,6 +610,7 @@ Partial Public Class AddinModule
             ' This runs only when no exception reached the outer catch.
             wordcustompanewindow.ProgressBar1.Visible = False
         Catch ex As Exception
+            If Not wordcustompanewindow Is Nothing Then wordcustompanewindow.ProgressBar1.Visible = False
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
                 Showmsgwindow("Error wordsidecontrol window" & ex.Message, 1)
                 Showmsgwindow("Error wordsidecontrol window:" & ex.StackTrace, 1)

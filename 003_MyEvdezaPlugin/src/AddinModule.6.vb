@@ -122,8 +122,8 @@ Partial Public Class AddinModule
 
 
         Catch ex As Exception
-            logthemessage("Error occured while opening the local documents")
-            logthemessage("Error occured while opening the local documents")
+            logthemessage("Error occured while opening the local documents" & ex.Message)
+            logthemessage("Error occured while opening the local documents" & ex.StackTrace)
 
 
         End Try
@@ -232,6 +232,7 @@ Partial Public Class AddinModule
                         Call powersidecontrolwindow("")
 
                     End If
+                    If Not regkey Is Nothing Then regkey.Close()
 
                     ' Blanking osxlsdocusername also resets the starting folder of the local-open
                     ' dialog for the next use.
@@ -289,6 +290,7 @@ Partial Public Class AddinModule
                     Call registrymodule.create_regkey(regkey, "zohoproxyport", "")
 
                 End If
+                If Not regkey Is Nothing Then regkey.Close()
  
             End If
 
@@ -676,8 +678,8 @@ Partial Public Class AddinModule
 
 
         Catch ex As Exception
-            logthemessage("Error occured while opening the local documents")
-            logthemessage("Error occured while opening the local documents")
+            logthemessage("Error occured while opening the local documents" & ex.Message)
+            logthemessage("Error occured while opening the local documents" & ex.StackTrace)
 
 
         End Try

@@ -87,16 +87,16 @@ Private Sub obdelixPowerPointEvents_WindowActivate(ByVal sender As System.Object
                         End If
                     End If
 
-                    ' This check runs for every entry, and authorName is taken from any entry that
-                    ' has document_name_url, whether or not its name matched.
+                    ' An entry with document_name_url matches on that name; only a matching entry
+                    ' gives authorName.
                     If Not xmlelem.ChildNodes(Index).SelectSingleNode("document_name_url") Is Nothing Then
                         ' The stored text has no extension; "report" matches a presentation named
-                        ' "report.doc".
-                        If StrComp(objpresentation.ActivePresentation.Name, Trim(xmlelem.ChildNodes(Index).SelectSingleNode("document_name_url").InnerText & ".doc"), CompareMethod.Text) = 0 Then
+                        ' "report" & powerextn.
+                        If StrComp(objpresentation.ActivePresentation.Name, Trim(xmlelem.ChildNodes(Index).SelectSingleNode("document_name_url").InnerText & powerextn), CompareMethod.Text) = 0 Then
                             docname = xmlelem.ChildNodes(Index).SelectSingleNode("document_name_url").InnerText
-                        End If
-                        If Not xmlelem.ChildNodes(Index).SelectSingleNode("authorName") Is Nothing Then
-                            authorName = xmlelem.ChildNodes(Index).SelectSingleNode("authorName").InnerText
+                            If Not xmlelem.ChildNodes(Index).SelectSingleNode("authorName") Is Nothing Then
+                                authorName = xmlelem.ChildNodes(Index).SelectSingleNode("authorName").InnerText
+                            End If
                         End If
                     End If
 
@@ -120,7 +120,7 @@ Private Sub obdelixPowerPointEvents_WindowActivate(ByVal sender As System.Object
                 powercustompanewindow.Labelauthorvalue.Text = ""
                 powersidecontrolwindow("")
                 getstatus("")
-            ElseIf StrComp(objpresentation.ActivePresentation.Name, Trim(docname & ".doc"), CompareMethod.Text) = 0 And gloginsuccess = True Then
+            ElseIf StrComp(objpresentation.ActivePresentation.Name, Trim(docname & powerextn), CompareMethod.Text) = 0 And gloginsuccess = True Then
                 workbooksharetype = False
                 powercustompanewindow.DataGridView1.Rows.Clear()
                 powercustompanewindow.Labelwbnamevalue.Text = ""

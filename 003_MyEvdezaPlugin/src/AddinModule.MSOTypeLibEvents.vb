@@ -175,10 +175,10 @@ Partial Public Class AddinModule
                             datevalue = New DateTime(1970, 1, 1)
                             Exit For
                         ElseIf (commonmodule.xmlelem.ChildNodes(i).SelectSingleNode("document_name_url") IsNot Nothing) = True Then
-                            ' The stored name gets ".doc" appended before comparing. For example,
-                            ' "Q3 plan" is compared as "Q3 plan.doc" against the presentation
-                            ' name, ignoring case.
-                            If StrComp(myapp.ActivePresentation.Name, Trim(commonmodule.xmlelem.ChildNodes(i).SelectSingleNode("document_name_url").InnerText & ".doc"), vbTextCompare) = 0 Then
+                            ' The stored name gets powerextn appended before comparing. For
+                            ' example, "Q3 plan" is compared as "Q3 plan.pptx" against the
+                            ' presentation name, ignoring case.
+                            If StrComp(myapp.ActivePresentation.Name, Trim(commonmodule.xmlelem.ChildNodes(i).SelectSingleNode("document_name_url").InnerText & commonmodule.powerextn), vbTextCompare) = 0 Then
 
                                 commonmodule.powercustompanewindow.Labelwbnamevalue.Text = ""
                                 commonmodule.powercustompanewindow.Labelwbnamevalue.Text = commonmodule.xmlelem.ChildNodes(i).SelectSingleNode("present_name").InnerText
@@ -276,8 +276,7 @@ Partial Public Class AddinModule
 
                         ' The request stream has to be written and closed before GetResponse is
                         ' called. Failures from here through ReadToEnd are outside the inner Try.
-                        ' They end the method in the outer Catch, which skips the step that hides
-                        ' ProgressBar1.
+                        ' They end the method in the outer Catch, which also hides ProgressBar1.
                         myStreamsharedetails = requestv4sharedetails.GetRequestStream()
                         Try
                             myStreamsharedetails.Write(databody, 0, databody.Length)
@@ -440,10 +439,7 @@ Partial Public Class AddinModule
                                 If StrComp(xmlupdateelem.ChildNodes(book_find_loop1).Attributes("bookid").InnerText, bookid, vbTextCompare) = 0 Then
                                     For k = 0 To xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readonly").Count - 1
                                         temp1 = xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readonly").Item(k).InnerText
-                                        ' Cached rows are tagged "zw" in the last column, while
-                                        ' freshly fetched rows for the same document are tagged
-                                        ' "upload".
-                                        commonmodule.powercustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, temp1, "ReadOnly", My.Resources.zohoplugin.delete_icon, bookid, "zw")
+                                        commonmodule.powercustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, temp1, "ReadOnly", My.Resources.zohoplugin.delete_icon, bookid, "upload")
 
                                         commonmodule.powercustompanewindow.Panelshareinfo.Visible = True
 
@@ -452,7 +448,7 @@ Partial Public Class AddinModule
                                     For k = 0 To xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readwriteuser").Count - 1
                                         temp1 = xmlupdateelem.ChildNodes(book_find_loop1).SelectNodes("readwriteuser").Item(k).InnerText
 
-                                        commonmodule.powercustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, temp1, "ReadWrite", My.Resources.zohoplugin.delete_icon, bookid, "zw")
+                                        commonmodule.powercustompanewindow.DataGridView1.Rows.Add(My.Resources.zohoplugin.usericongif, temp1, "ReadWrite", My.Resources.zohoplugin.delete_icon, bookid, "upload")
                                         commonmodule.powercustompanewindow.Panelshareinfo.Visible = True
 
                                     Next
@@ -474,7 +470,8 @@ Partial Public Class AddinModule
 
         Catch ex As Exception
             ' Errors reach the user only at the "Info" log level. At any other level the panel
-            ' keeps whatever state it had when the exception occurred.
+            ' keeps whatever state it had when the exception occurred, less the progress bar.
+            If Not commonmodule.powercustompanewindow Is Nothing Then commonmodule.powercustompanewindow.ProgressBar1.Visible = False
             If (StrComp(commonmodule.gEvdezaLogLevel, "Info", vbTextCompare) = 0) Then
                 commonmodule.Showmsgwindow("Error wordsidecontrol window" & ex.Message, 1)
                 commonmodule.Showmsgwindow("Error wordsidecontrol window:" & ex.StackTrace, 1)

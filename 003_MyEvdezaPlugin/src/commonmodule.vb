@@ -376,12 +376,12 @@ Module commonmodule
                 xmlnode = xmlelem.SelectSingleNode(strdocname)
                 Oldxmlnode = xmlelem.SelectSingleNode(sAttrValue)
                 If xmlnode Is Nothing And Oldxmlnode Is Nothing Then
-                    Call appendmapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, "permission", authorname, shareddocvalue)
+                    Call appendmapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, permission, authorname, shareddocvalue)
                 Else
-                    Call replacemapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, "permission", authorname, shareddocvalue)
+                    Call replacemapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, permission, authorname, shareddocvalue)
                 End If
             Else
-                Call appendmapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, "permission", authorname, shareddocvalue)
+                Call appendmapxml(docid, filename, pathname, updatetimeid, createtimeid, updatelockid, extnid, docversion, permission, authorname, shareddocvalue)
             End If
         Catch ex As Exception
             logthemessage("Updatexml-xls-Error:" & ex.StackTrace)
@@ -426,7 +426,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 xmldom.Save(oslogusername & fname)
@@ -463,7 +463,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 xmldom.Save(oslogusername & fname)
@@ -500,7 +500,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 xmldom.Save(oslogusername & fname)
@@ -548,7 +548,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 If Not Oldnode Is Nothing Then
@@ -596,7 +596,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 xmldom.Save(oslogusername & fname)
@@ -621,12 +621,12 @@ Module commonmodule
                 AddChild(xmldom, newnode, "present_id", docid)
                 AddChild(xmldom, newnode, "present_name", filename)
                 AddChild(xmldom, newnode, "servicetype", updatelockid)
-                If DocEncryptAuthID <> "" Then
+                If PresentEncryptAuthID <> "" Then
                     AddChild(xmldom, newnode, "EncryptedAuthID", createtimeid)
                 Else
                     AddChild(xmldom, newnode, "version", createtimeid)
                 End If
-                DocEncryptAuthID = ""
+                PresentEncryptAuthID = ""
                 AddChild(xmldom, newnode, "location", updatetimeid)
                 AddChild(xmldom, newnode, "sharedtype", CStr(presentationsharetype))
                 AddChild(xmldom, newnode, "extension", "doc")
@@ -639,7 +639,7 @@ Module commonmodule
                     AddChild(xmldom, newnode, "shareddocvalue", shareddocvalue)
                 End If
                 shareddocvalue = ""
-                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, mmmm dd, yyyy") & Format(Now(), "/hh:mm:ss"))
+                AddChild(xmldom, newnode, "localtime", Format(Now(), "dddd, MMMM dd, yyyy") & Format(Now(), "/hh:mm:ss"))
                 encryptpass = encryclass.Encrypt(gzohopassword, "PASS_PASSPHRASE", "PASS_SALT", "SHA1", 3, "<init-vector-16>", 256)
                 AddChild(xmldom, newnode, "password", encryptpass)
                 xmldom.Save(oslogusername & fname)
@@ -852,7 +852,7 @@ Module commonmodule
                     For Each bkTmp In oXls.Workbooks
                         sTmp = pathname & bkTmp.Name
                         If sTmp = wbname Then
-                            oXls.ActiveWorkbook.Save()
+                            bkTmp.Save()
                             bkTmp.Close()
                             File.Delete(sTmp)
                             WorkbookIsOpen = True

@@ -133,7 +133,7 @@ Module sheetmodule
                             xbuffer = System.Text.Encoding.UTF8.GetBytes("sharedDocName=" & workbook_name)
                             request = HttpWebRequest.Create(gEvdezaDocServerName & "api/private/json/shareddownloaddocument/" & shareddocvalue & "?ticket=" & gEvdezaTicketId)
                         Else
-                            xbuffer = System.Text.Encoding.UTF8.GetBytes("&docname=" & workbook_name & "docid=" & workbookid)
+                            xbuffer = System.Text.Encoding.UTF8.GetBytes("&docname=" & workbook_name & "&docid=" & workbookid)
                             request = HttpWebRequest.Create(gEvdezaDocServerName & "api/private/json/downloaddocument/" & workbookid & "?ticket=" & gEvdezaTicketId & "&apikey=" & APIKEY)
                         End If
 
@@ -154,7 +154,7 @@ Module sheetmodule
                             .Headers.Add("Brief", "t")
                         End With
                         Dim filestream As FileStream
-                        Dim downloadcount As Integer
+                        Dim downloadcount As Long
                         Dim response As HttpWebResponse = Nothing
                         Dim readstream As Stream
                         Dim currentPercent As Long
@@ -439,7 +439,7 @@ Module sheetmodule
                     builder.Append(Path.GetFileName(fullworkbook))
                     builder.Append("""")
                     builder.Append(vbCrLf)
-                    builder.Append("Content-Type=")
+                    builder.Append("Content-Type: ")
                     builder.Append("xls;")
                     builder.Append("")
                     builder.Append(vbCrLf)
@@ -827,7 +827,7 @@ Module sheetmodule
             burl = xmlelem.SelectSingleNode("//methodResponse/save/document_name_url").InnerText
             wbookname = xmlelem.SelectSingleNode("//methodResponse/save/document_name").InnerText
             wbookpath = pathname
-            updatedocmapxml(resultid, bookname, wbookpath, ldocversion, burl, "doc", pathname, ldocversion, documentpermission, "", "")
+            updatedocmapxml(resultid, bookname, wbookpath, ldocversion, createdtime, servicetype, "doc", ldocversion, documentpermission, "", "")
         End If
     End Sub
 

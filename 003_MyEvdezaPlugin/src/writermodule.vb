@@ -214,7 +214,7 @@ Module writermodule
             If Not (shareddocvalue = "") Then
               postDataBytes = System.Text.Encoding.UTF8.GetBytes("sharedDocName=" & filename)
             Else
-              postDataBytes = System.Text.Encoding.UTF8.GetBytes("&docname=" & filename & "docid=" & docid)
+              postDataBytes = System.Text.Encoding.UTF8.GetBytes("&docname=" & filename & "&docid=" & docid)
             End If
 
             Dim request As HttpWebRequest
@@ -258,7 +258,7 @@ Module writermodule
 
             Dim outstm As FileStream = New FileStream(createfolder & filename, FileMode.Create, FileAccess.Write)
 
-            Dim readcount As Integer = 0
+            Dim readcount As Long = 0
 
             Dim progcount As Long
 

@@ -81,6 +81,7 @@ Public Class PaneTests
     <Theory>
     <InlineData("excel", "zohosheet", "Ledger.xlsx", "Own WorkBook")>
     <InlineData("word", "zw", "Memo.docx", "Own Document")>
+    <InlineData("word", "upload", "Minutes.docx", "Own Document")>
     <InlineData("powerpoint", "upload", "Talk.pptx", Nothing)>
     Public Sub ThePaneFollowsSignInAndTheDocumentAndListsItsSharesUntilOneIsCancelled(app As String, servicetype As String, file As String, doctype As String)
         Dim id = SeedDoc(TestUser, servicetype, file, "bob:readonly", "dave:readwrite")
@@ -119,6 +120,17 @@ Public Class PaneTests
         Pump()
         Assert.DoesNotContain(vbTab & "bob" & vbTab, ServerShares(id))
         Assert.Equal({"dave ReadWrite"}, Shares(host))
+
+        ' A refresh that cannot reach the server still hides the progress bar.
+        IO.File.Delete(ShareXml())
+        Dim servers = {gEvdezaSheetServerName, gEvdezaWriterServerName, gEvdezaDocServerName}
+        gEvdezaSheetServerName = "http://127.0.0.1:9/" : gEvdezaWriterServerName = gEvdezaSheetServerName : gEvdezaDocServerName = gEvdezaSheetServerName
+        Try
+            Reactivate(host)
+        Finally
+            gEvdezaSheetServerName = servers(0) : gEvdezaWriterServerName = servers(1) : gEvdezaDocServerName = servers(2)
+        End Try
+        Assert.False(FindControl(Of ProgressBar)(SidePane(host), "ProgressBar1").Visible)
     End Sub
 
     ' Read-only permission applies to sheet and writer documents; PowerPoint has uploaded ones only.
@@ -140,6 +152,24 @@ Public Class PaneTests
             Assert.Equal(doctype, LabelText(host, "Labeldoctypevalue"))
             Assert.False(RibbonButton(host, Res.ribbon_save).Enabled)
         End If
+    End Sub
+
+    ' Each shared workbook keeps its own author when the user switches back to it.
+    <Fact>
+    Public Sub ASharedWorkbookShowsItsOwnAuthorAfterAnotherAuthorsWorkbookOpened()
+        SeedServer("--user", "carol:pw")
+        Dim first = SeedDoc("bob", "zohosheet", "Costs.xlsx", TestUser & ":readonly")
+        Dim second = SeedDoc("carol", "zohosheet", "Sales.xlsx", TestUser & ":readonly")
+        Dim host = StartHost("excel")
+        SignIn(SidePane(host))
+        OpenFromEvdeza("excel", first, "sharedtomedocs", "Shared to me")
+        OpenFromEvdeza("excel", second, "sharedtomedocs", "Shared to me")
+        Assert.Equal("carol", LabelText(host, "Labelauthorvalue"))
+
+        CType(host, Object).Workbooks("Costs.xlsx").Activate()
+        Pump()
+        Assert.Equal("Costs.xlsx", LabelText(host, "Labelwbnamevalue"))
+        Assert.Equal("bob", LabelText(host, "Labelauthorvalue"))
     End Sub
 
     <Theory>

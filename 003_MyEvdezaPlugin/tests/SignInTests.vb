@@ -124,6 +124,8 @@ Public Class SignInTests
 
         AssertSignedOut(host)
         Assert.False(File.Exists(TicketFile(ticket)))
+        ' Opened again: under Mono a handle held across the sign-out no longer reads the key once the add-in closes its own.
+        key = AddinKey("word")
         Assert.Equal("", key.GetValue("zohoticketid"))
         Assert.Equal(If(remember, TestUser, ""), If(remember, DecryptName(key.GetValue("zohousername")), key.GetValue("zohousername")))
         Assert.Equal(remember, CStr(key.GetValue("zohopassword")) <> "")

@@ -370,6 +370,7 @@ namespace EvdezaServer
 				// R7: docs (emailids, documentid in the body) or sheet/writer (id in the path, emailid in the body).
 				bool json = p.StartsWith("api/private/json/");
 				string d = Doc(json ? Get(form2, "documentid") : id, me);
+				if (!json && Type(d) == "upload") throw new Err("1804"); // sheet and writer know only their own documents
 				if (Owner(d) != me) throw new Err("1904");
 				var emails = (Get(form2, json ? "emailids" : "emailid") ?? "").Split(',').Select(x => x.Trim()).ToList();
 				var shares = Shares(d);

@@ -162,7 +162,9 @@ namespace Microsoft.Office.Core
 		internal void Load(string fullName, string given)
 		{
 			content = File.ReadAllBytes(fullName);
-			shown = Encoding.UTF8.GetString(content);
+			// A large file shows its first 64 KB only (Mono's text box takes minutes to lay out tens of megabytes); its bytes
+			// stay whole unless that text is edited.
+			shown = Encoding.UTF8.GetString(content, 0, Math.Min(content.Length, 1 << 16));
 			View.Text = shown;
 			Place(given, fullName);
 		}
