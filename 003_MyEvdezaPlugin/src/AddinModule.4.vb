@@ -288,10 +288,10 @@ Partial Public Class AddinModule
                         If Not xmlelem.ChildNodes(cnt).SelectSingleNode("permission") Is Nothing Then
                             If StrComp(xmlelem.ChildNodes(cnt).SelectSingleNode("permission").InnerText, "false", CompareMethod.Text) = 0 Then
                                 workbookpermission = False
-
+                                m_objexcelappt.StatusBar = "This is Readonly workBook"
                             Else
                                 workbookpermission = True
-
+                                m_objexcelappt.StatusBar = ""
                             End If
 
                         End If
