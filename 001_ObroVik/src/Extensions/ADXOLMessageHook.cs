@@ -59,7 +59,7 @@ namespace ObroVik.Extensions
 			{
 				for (int i = 0; i < watchObjects.Count; i++)
 				{
-					if ((IntPtr)wParam == IntPtr.Zero)
+					if (wParam == IntPtr.Zero)
 					{
 						((IProcessHookEvent)(watchObjects[i])).START_WM_SETREDRAW(hWnd);
 					}else{
@@ -68,7 +68,7 @@ namespace ObroVik.Extensions
 				}
 				// A redraw-off message stops here and does not reach the per-window dispatch
 				// below; only redraw-on continues.
-				if ((IntPtr)wParam == IntPtr.Zero) //OL 2010.
+				if (wParam == IntPtr.Zero) //OL 2010.
 				{
 					return;
 				}

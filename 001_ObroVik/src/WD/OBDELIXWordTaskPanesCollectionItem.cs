@@ -143,7 +143,7 @@ namespace ObroVik.WD {
         {
             get
             {
-                IntPtr WordWindowHandle = (IntPtr)WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
+                IntPtr WordWindowHandle = WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
                 // If no active window of the Word class is found, the pane is looked up through
                 // the window whose caption matches the active Word window.
                 if (WordWindowHandle == IntPtr.Zero)
@@ -177,7 +177,7 @@ namespace ObroVik.WD {
 
         internal OBDELIXWordTaskPane GetCurrentTaskPaneInstance(EmbeddedFormStates EmbeddedFormState)
         {
-            IntPtr WordWindowHandle = (IntPtr)WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
+            IntPtr WordWindowHandle = WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
             foreach (OBDELIXWordTaskPane TaskPaneInstance in taskPaneInstances)
             {
                 // Visible needs only a visible pane, and Active needs one that is both visible and
