@@ -21,8 +21,7 @@ namespace ObroVik.Extensions
 		}
 		public int AddItem(IntPtr AuditHostHandle, ObdelixItemType ItemType, string ClassPath)
 		{
-			int RetVal = Add(new OBDELIXAuditWindow(AuditHostHandle, ItemType, ClassPath));
-			return RetVal;
+			return Add(new OBDELIXAuditWindow(AuditHostHandle, ItemType, ClassPath));
 		}
 		public void RemoveItem(OBDELIXAuditWindow auditWindow)
 		{
