@@ -15,7 +15,7 @@ namespace ObroVik.Extensions
 		/// </summary>
 		internal Color GetBackColor(int hostVersion)
 		{
-			if (hostVersion >= 12)
+			if (hostVersion >= (int)OBDELIXHostVersion.v2007)
 				return Color.FromArgb(213, 228, 242);
 			return SystemColors.Control;
 		}

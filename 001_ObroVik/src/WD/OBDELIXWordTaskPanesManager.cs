@@ -19,7 +19,7 @@ namespace ObroVik.WD {
 		/// <summary>
 		/// Host type the add-in module reports for Word.
 		/// </summary>
-		private const int WordHostType = 2;
+		private const int WordHostType = (int)OBDELIXOfficeHostApp.ohaWord;
 		/// <summary>
 		/// Registry subkey, under the add-in's key, that holds the Word items' saved positions.
 		/// </summary>
