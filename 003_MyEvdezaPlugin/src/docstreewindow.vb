@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' The Evdeza documents window. addingnew False (Open): the signed-in user's documents from the
-''' docs listing (R3), under "My Folders" and its folders, and the documents shared to the user
+''' docs listing, under "My Folders" and its folders, and the documents shared to the user
 ''' under "Shared to me"; the chosen one is opened through the routine of the current host.
 ''' addingnew True (Save As): the same tree is used to choose the destination folder.
 ''' Folder nodes have the folder id as Name ("folder" for My Folders) and no Tag; document nodes

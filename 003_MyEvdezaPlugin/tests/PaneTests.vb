@@ -1,5 +1,5 @@
-' Issue [K]: the side pane's panels, document and recent information, the share grid (R4, R5, R6, share.xml) and
-' cancelling a share (R7); "add to Evdeza".
+' The side pane's panels, document and recent information, the share grid (share.xml) and
+' cancelling a share; "add to Evdeza".
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -77,7 +77,7 @@ Public Class PaneTests
         Return IO.File.ReadAllText(file)
     End Function
 
-    ' One own document per host, in the share-list reply of its service: sheet (R4), writer (R5), docs (R6).
+    ' One own document per host, in the share-list reply of its service: sheet, writer, docs.
     <Theory>
     <InlineData("excel", "zohosheet", "Ledger.xlsx", "Own WorkBook")>
     <InlineData("word", "zw", "Memo.docx", "Own Document")>
