@@ -429,8 +429,8 @@ Partial Public Class AddinModule
 
             If StrComp(gEvdezaLogLevel, "Info", vbTextCompare) = 0 Then
 
-                Call Showmsgwindow("Error Occured while Sign in to Evdeza" + ex.Message, 2)
-                Call Showmsgwindow("Error Occured while Sign in to Evdeza" + ex.StackTrace, 2)
+                Call Showmsgwindow("Error Occured while Sign in to Evdeza" + ex.Message, logger.WarningMessage)
+                Call Showmsgwindow("Error Occured while Sign in to Evdeza" + ex.StackTrace, logger.WarningMessage)
 
             End If
 

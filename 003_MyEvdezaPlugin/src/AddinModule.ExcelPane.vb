@@ -766,8 +766,8 @@ Partial Public Class AddinModule
 
 
                         If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                            Showmsgwindow("Excel sidebar window error:" + ex.Message, 2)
-                            Showmsgwindow("Excel sidebar window error:" + ex.StackTrace, 2)
+                            Showmsgwindow("Excel sidebar window error:" + ex.Message, logger.WarningMessage)
+                            Showmsgwindow("Excel sidebar window error:" + ex.StackTrace, logger.WarningMessage)
 
                         End If
 
@@ -820,8 +820,8 @@ Partial Public Class AddinModule
 
 
                         If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                            Showmsgwindow("Error excelsidecontrolwindow " + ex.Message, 2)
-                            Showmsgwindow("Error excelsidecontrolwindow " + ex.StackTrace, 2)
+                            Showmsgwindow("Error excelsidecontrolwindow " + ex.Message, logger.WarningMessage)
+                            Showmsgwindow("Error excelsidecontrolwindow " + ex.StackTrace, logger.WarningMessage)
 
                         End If
 

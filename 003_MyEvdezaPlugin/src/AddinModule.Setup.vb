@@ -560,8 +560,8 @@ Partial Public Class AddinModule
             ' Errors are only shown when the log level is "Info"; at any other level they are
             ' swallowed and the controls may be left partly updated.
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occured while loading ribbon" & ex.Message, 2)
-                Showmsgwindow("Error occured while loading ribbon" & ex.StackTrace, 2)
+                Showmsgwindow("Error occured while loading ribbon" & ex.Message, logger.WarningMessage)
+                Showmsgwindow("Error occured while loading ribbon" & ex.StackTrace, logger.WarningMessage)
 
             End If
 
@@ -575,10 +575,10 @@ Partial Public Class AddinModule
 
             ' The generic sign-in error is always shown; message and stack trace follow only at
             ' "Info" level.
-            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, 2)
+            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, logger.WarningMessage)
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occured while sign in to Evdeza" & ex.Message, 2)
-                Showmsgwindow("Error occured while sign in to Evdeza" & ex.StackTrace, 2)
+                Showmsgwindow("Error occured while sign in to Evdeza" & ex.Message, logger.WarningMessage)
+                Showmsgwindow("Error occured while sign in to Evdeza" & ex.StackTrace, logger.WarningMessage)
             End If
         End Try
 

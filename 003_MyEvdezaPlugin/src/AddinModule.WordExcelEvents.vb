@@ -153,8 +153,8 @@ Partial Public Class AddinModule
             ' Errors are shown only when the log level is "Info", ignoring case. Otherwise
             ' activation failures are silent.
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Excel-Window Active:" + ex.Message, 2)
-                Showmsgwindow("Excel-Window Active:" + ex.StackTrace, 2)
+                Showmsgwindow("Excel-Window Active:" + ex.Message, logger.WarningMessage)
+                Showmsgwindow("Excel-Window Active:" + ex.StackTrace, logger.WarningMessage)
             End If
         End Try
     End Sub
@@ -325,8 +325,8 @@ Partial Public Class AddinModule
 
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Word-window active:" + ex.Message, 2)
-                Showmsgwindow("Word-window active:" + ex.StackTrace, 2)
+                Showmsgwindow("Word-window active:" + ex.Message, logger.WarningMessage)
+                Showmsgwindow("Word-window active:" + ex.StackTrace, logger.WarningMessage)
             End If
         End Try
     End Sub

@@ -305,10 +305,10 @@ Module commonmodule
             ElseIf StrComp(typeofobject, "Power", CompareMethod.Text) = 0 Then
                 powercustompanewindow.ProgressBar1.Visible = False
             End If
-            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, 2)
+            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, logger.WarningMessage)
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error:" & ex.Message, 2)
-                Showmsgwindow("Error:" & ex.StackTrace, 2)
+                Showmsgwindow("Error:" & ex.Message, logger.WarningMessage)
+                Showmsgwindow("Error:" & ex.StackTrace, logger.WarningMessage)
             End If
             gzohousername = ""
             gzohopassword = ""
@@ -352,7 +352,7 @@ Module commonmodule
             End If
             Return checkworkbooklocalexist
         Catch ex As Exception
-            Showmsgwindow(String.Format(My.Resources.commonresource.commonmsg_documentdownloaderr, My.Resources.commonresource.commonmsg_workbook), 2)
+            Showmsgwindow(String.Format(My.Resources.commonresource.commonmsg_documentdownloaderr, My.Resources.commonresource.commonmsg_workbook), logger.WarningMessage)
             logthemessage("Problem downloading" & vbCrLf & "workbook from Evdeza-:" & ex.StackTrace)
         End Try
     End Function
@@ -756,7 +756,7 @@ Module commonmodule
             End If
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occured while intializing the setup ", 2)
+                Showmsgwindow("Error occured while intializing the setup ", logger.WarningMessage)
             End If
             logthemessage("Error occured while intializing the setup:" & ex.Message)
         End Try
@@ -962,7 +962,7 @@ Module commonmodule
             End If
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occurred while registering the values:", 2)
+                Showmsgwindow("Error occurred while registering the values:", logger.WarningMessage)
             End If
         End Try
     End Function
@@ -982,7 +982,7 @@ Module commonmodule
         End If
         If img = 1 Then
             objform.BackgroundImage = My.Resources.msg_component_info
-        ElseIf img = 2 Then
+        ElseIf img = logger.WarningMessage Then
             objform.BackgroundImage = My.Resources.msg_component_warn
         End If
         objform.ShowDialog()
@@ -1158,9 +1158,9 @@ Module commonmodule
             End If
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occured while retrieving recent files", 2)
-                Showmsgwindow("Error occured while retrieving recent files" & ex.Message, 2)
-                Showmsgwindow("Error occured while retrieving recent files" & ex.StackTrace, 2)
+                Showmsgwindow("Error occured while retrieving recent files", logger.WarningMessage)
+                Showmsgwindow("Error occured while retrieving recent files" & ex.Message, logger.WarningMessage)
+                Showmsgwindow("Error occured while retrieving recent files" & ex.StackTrace, logger.WarningMessage)
             End If
         End Try
     End Sub
@@ -1258,9 +1258,9 @@ Module commonmodule
         Catch ex As Exception
 
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("Error occured while retrieving recent files", 2)
-                Showmsgwindow("recentexceldocroutine:" & ex.StackTrace, 2)
-                Showmsgwindow("recentexceldocroutine:" & ex.StackTrace, 2)
+                Showmsgwindow("Error occured while retrieving recent files", logger.WarningMessage)
+                Showmsgwindow("recentexceldocroutine:" & ex.StackTrace, logger.WarningMessage)
+                Showmsgwindow("recentexceldocroutine:" & ex.StackTrace, logger.WarningMessage)
             End If
 
         End Try
@@ -1506,8 +1506,8 @@ Module commonmodule
             End If
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow("recentdocsexceldocument:" & ex.StackTrace, 2)
-                Showmsgwindow("recentdocsexceldocument:" & ex.StackTrace, 2)
+                Showmsgwindow("recentdocsexceldocument:" & ex.StackTrace, logger.WarningMessage)
+                Showmsgwindow("recentdocsexceldocument:" & ex.StackTrace, logger.WarningMessage)
             End If
         End Try
     End Function
@@ -2183,9 +2183,9 @@ Module commonmodule
             End If
         Catch ex As Exception
             If StrComp(gEvdezaLogLevel, "Info", CompareMethod.Text) = 0 Then
-                Showmsgwindow(" Presentation-Error occured while retrieving recent files", 2)
-                Showmsgwindow(" Presentation-Error occured while retrieving recent files" & ex.Message, 2)
-                Showmsgwindow(" Presentation-Error occured while retrieving recent files" & ex.StackTrace, 2)
+                Showmsgwindow(" Presentation-Error occured while retrieving recent files", logger.WarningMessage)
+                Showmsgwindow(" Presentation-Error occured while retrieving recent files" & ex.Message, logger.WarningMessage)
+                Showmsgwindow(" Presentation-Error occured while retrieving recent files" & ex.StackTrace, logger.WarningMessage)
             End If
         End Try
     End Sub
@@ -2382,8 +2382,8 @@ Module commonmodule
                 Next
             End If
         Catch ex As Exception
-            Showmsgwindow("Err:" & ex.Message, 2)
-            Showmsgwindow("Err:" & ex.StackTrace, 2)
+            Showmsgwindow("Err:" & ex.Message, logger.WarningMessage)
+            Showmsgwindow("Err:" & ex.StackTrace, logger.WarningMessage)
         End Try
     End Sub
 End Module

@@ -141,11 +141,11 @@ Public Class docstreewindow
                 foldernode = foldernode.Parent
             End If
             If foldernode Is Nothing OrElse foldernode.Name = "" Then
-                Showmsgwindow(My.Resources.commonresource.commonmsg_selectfolder, 2)
+                Showmsgwindow(My.Resources.commonresource.commonmsg_selectfolder, logger.WarningMessage)
                 Return
             End If
             If Trim(TextBox1.Text) = "" Then
-                Showmsgwindow(My.Resources.commonresource.commonmsg_filenameerr, 2)
+                Showmsgwindow(My.Resources.commonresource.commonmsg_filenameerr, logger.WarningMessage)
                 Return
             End If
             majorfolderpath = foldernode.FullPath & "\"

@@ -49,7 +49,7 @@ Module loginmodule
     ''' </summary>
     Public Function signinroutine(ByVal username As String, ByVal password As String, ByVal remember As Boolean) As Boolean
         If Trim(username) = "" Or password = "" Then
-            Showmsgwindow(My.Resources.commonresource.commonmsg_mandatory, 2)
+            Showmsgwindow(My.Resources.commonresource.commonmsg_mandatory, logger.WarningMessage)
             Return False
         End If
         storecredentials = remember
@@ -57,7 +57,7 @@ Module loginmodule
         sidepaneinstance()
         If Not loginaccounts(Trim(username), password) Then
             ' loginaccounts itself reports only a failed request, not a refused login.
-            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, 2)
+            Showmsgwindow(My.Resources.commonresource.commonmsg_signinerr, logger.WarningMessage)
             Return False
         End If
         DoUserConfiguration(gzohousername)

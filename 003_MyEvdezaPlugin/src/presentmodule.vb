@@ -286,7 +286,7 @@ Module presentmodule
                 objinst.powersidecontrolwindow(authorname)
             End If
         Catch ex As Exception
-            Showmsgwindow("Problem while saving presentation", 2)
+            Showmsgwindow("Problem while saving presentation", logger.WarningMessage)
             logthemessage("Savepresentation:" & ex.Message)
             logthemessage("Savepresentation:" & ex.StackTrace)
         End Try

@@ -605,7 +605,7 @@ Module sheetmodule
             End If
             objexcelprocess.StatusBar = ""
         Catch ex As Exception
-            Showmsgwindow("problem while saving excel workbook", 2)
+            Showmsgwindow("problem while saving excel workbook", logger.WarningMessage)
             logthemessage("Saveexcelworkbook:" & ex.Message)
             logthemessage("Saveexcelworkbook:" & ex.StackTrace)
         End Try
@@ -859,7 +859,7 @@ Module sheetmodule
         If InStr(sres, "DOCUMENT_SAVED_SUCCESSFULLY", CompareMethod.Text) <> 0 Then
             Return True
         ElseIf InStr(sres, "Your permission is changed to Read-Only", CompareMethod.Text) <> 0 Then
-            Showmsgwindow("The File is shared to you as Readonly. You cannot save the document.", 2)
+            Showmsgwindow("The File is shared to you as Readonly. You cannot save the document.", logger.WarningMessage)
             Return False
         ElseIf InStr(sres, "DOCUMENT_CHECKEDOUT_BY", CompareMethod.Text) <> 0 Then
             Dim strval() As String, authorname As String
@@ -869,7 +869,7 @@ Module sheetmodule
             If strval.Length > 1 Then
                 authorname = strval(1)
             End If
-            Showmsgwindow("The Document is Checked Out by " & authorname & ". You cannot save the document.", 2)
+            Showmsgwindow("The Document is Checked Out by " & authorname & ". You cannot save the document.", logger.WarningMessage)
             Return False
         End If
     End Function
