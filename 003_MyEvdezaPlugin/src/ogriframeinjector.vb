@@ -14,7 +14,7 @@ Class ogriframeinjector
     End Sub
     Public ReadOnly Property getTopic() As String
         Get
-            Return CType(Me._m_GetRawblock, String)
+            Return Me._m_GetRawblock
         End Get
     End Property
 

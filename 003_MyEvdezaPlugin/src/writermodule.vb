@@ -419,7 +419,7 @@ Module writermodule
         ' An empty map file is created if none exists, so the Load below does not fail.
         If System.IO.File.Exists(commonmodule.oslogusername & "mapzohoword.xml") = False Then
 
-          commonmodule.xmldom.LoadXml(CStr("<mapxml></mapxml>"))
+          commonmodule.xmldom.LoadXml("<mapxml></mapxml>")
 
           commonmodule.xmldom.Save(commonmodule.oslogusername & "mapzohoword.xml")
 
