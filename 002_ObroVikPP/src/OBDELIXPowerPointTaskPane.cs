@@ -630,11 +630,11 @@ namespace ObroVik.PP {
         /// </summary>
         internal override Microsoft.Win32.RegistryKey ObdelixRegistryKey()
 		{
-			return (Microsoft.Win32.RegistryKey)OBDELIXPowerPointTaskPanesManager.ObdelixRegistryKey();
+			return OBDELIXPowerPointTaskPanesManager.ObdelixRegistryKey();
 		}
         internal override Microsoft.Win32.RegistryKey ObdelixLocalRegistryKey()
 		{
-			return (Microsoft.Win32.RegistryKey)this.PowerPointTaskPanesManager.ObdelixLocalRegistryKey();
+			return this.PowerPointTaskPanesManager.ObdelixLocalRegistryKey();
 		}
 		internal override ObroVik.Extensions.ObdelixInternalRegionState GetDefaultRegionState() {
 			return (ObroVik.Extensions.ObdelixInternalRegionState)this.Item.DefaultRegionState;

@@ -164,7 +164,7 @@ namespace ObroVik.PP
 
         internal OBDELIXPowerPointTaskPane GetCurrentTaskPaneInstance(EmbeddedFormStates EmbeddedFormState)
 		{
-            IntPtr handle = (IntPtr)WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
+            IntPtr handle = WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
 
             foreach (OBDELIXPowerPointTaskPane item in TaskPaneInstances)
             {
@@ -173,7 +173,7 @@ namespace ObroVik.PP
                 if ((EmbeddedFormState == EmbeddedFormStates.Visible && item.Visible) ||
                     (EmbeddedFormState == EmbeddedFormStates.Active && item.Visible && item.Active))
                 {
-                    if (handle == item.Handle || (IntPtr)handle == item.CurrentPowerPointWindowHandle)
+                    if (handle == item.Handle || handle == item.CurrentPowerPointWindowHandle)
                     {
                         return item;
                     }
@@ -235,7 +235,7 @@ namespace ObroVik.PP
                             return null;
                     }
 
-                    IntPtr handle = (IntPtr)WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
+                    IntPtr handle = WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
 
                     // If no window of the manager's class is active, the main window is found by
                     // the caption of the active document window.
@@ -259,7 +259,7 @@ namespace ObroVik.PP
                     {
                         // An instance matches if the handle is either its own window or the
                         // PowerPoint window it is embedded in.
-                        if (handle == item.Handle || (IntPtr)handle == item.CurrentPowerPointWindowHandle)
+                        if (handle == item.Handle || handle == item.CurrentPowerPointWindowHandle)
                         {
                             return item;
                         }
