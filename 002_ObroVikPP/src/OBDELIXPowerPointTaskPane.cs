@@ -470,8 +470,7 @@ namespace ObroVik.PP {
 			{
 				bool result = true;
 				try {
-					bool cancel = false;
-					using (OBDELIXSplitterMoveEventArgs args = new OBDELIXSplitterMoveEventArgs(newSize, cancel))
+					using (OBDELIXSplitterMoveEventArgs args = new OBDELIXSplitterMoveEventArgs(newSize, false))
 					{
 						using (new ObroVik.Extensions.OBDELIXEventRaising("OBDELIXSplitterMove", ObroVik.Extensions.EventOptions.LockRegionState))
 						{
@@ -542,13 +541,12 @@ namespace ObroVik.PP {
 			// The edge is offered only when every bit of its flag is present in
 			// AllowedDropPositions. A zero app window handle adds nothing.
 			if ((this.Item.AllowedDropPositions & AllowedDropPosition) == AllowedDropPosition) {
-				ObroVik.Extensions.ObdelixItemType ItemType = ObroVik.Extensions.ObdelixItemType.PPMain;
 				System.IntPtr hwnd = this.fAppWindowProperty.WindowHandle;
 				if (hwnd != System.IntPtr.Zero) {
 					ObroVik.Extensions.ObdelixDragItemParams dip = new ObroVik.Extensions.ObdelixDragItemParams();
 					dip.Disabled = false;
 					dip.DragLayout = dragWindowLayouts;
-					dip.ItemType = ItemType;
+					dip.ItemType = ObroVik.Extensions.ObdelixItemType.PPMain;
 					dip.ItemHandle = hwnd;
 					dip.Reserved = System.IntPtr.Zero;
 					ADragItems.Add(dip);
@@ -700,8 +698,7 @@ namespace ObroVik.PP {
 				// Only a low word of 2 in wParam is handled; lParam, the destroyed child's handle,
 				// is compared with this pane's app window handle, and on a match the manager
 				// hides the pane for that host.
-				int row = ObroVik.Extensions.WindowsAPI.LOWORD(wParam.ToInt32());
-				if (row == 2) {
+				if (ObroVik.Extensions.WindowsAPI.LOWORD(wParam.ToInt32()) == 2) {
 					ObroVik.Extensions.AppWindowProperty prop = this.fAppWindowProperty;
 					if (prop.WindowHandle == lParam) {
 						if (this.manager != null) {

@@ -201,8 +201,7 @@ namespace ObroVik.PP
                     // is passed to ExceptionManager and the caller gets null.
                     if (this.taskPaneInstances.Count > 0)
                         throw new Exception("An instance of OBDELIXPowerPointTaskPane already exists.");
-                    OBDELIXPowerPointTaskPane Form = this.FormsManager.CreateTaskPaneInstance(this, ContextArguments.HostHandle);
-                    return Form;
+                    return this.FormsManager.CreateTaskPaneInstance(this, ContextArguments.HostHandle);
                 }
                 catch (Exception e)
                 {

@@ -547,8 +547,7 @@ namespace ObroVik.PP {
 		/// unless the registry call throws. Callers own the returned key and must close it.
 		/// </summary>
 		internal static RegistryKey ObdelixRegistryKey() {
-			RegistryKey Registry = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\Microsoft\Office\PowerPoint\AddIns\" + Globals.ADXPPForm);
-			return Registry;
+			return Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\Microsoft\Office\PowerPoint\AddIns\" + Globals.ADXPPForm);
 		}
 
 		/// <summary>
@@ -559,8 +558,7 @@ namespace ObroVik.PP {
 			if (this.AddinModule != null) {
 				RegistryKey rkAddinModuleKey = AddinModuleWrapper.GetRegistryKey(AddinModule);
 				if (rkAddinModuleKey != null) {
-					RegistryKey The = rkAddinModuleKey.CreateSubKey(Globals.ADXPPForm);
-					return The;
+					return rkAddinModuleKey.CreateSubKey(Globals.ADXPPForm);
 				}
 			}
 			return null;
@@ -852,8 +850,7 @@ namespace ObroVik.PP {
 						customform.ObdelixPPHide(true);
 					}
 					if (cancelArgs.DisableItem) {
-						OBDELIXPowerPointTaskPanesCollectionItem ltmp = customform.Item;
-						ltmp.Enabled = false;
+						customform.Item.Enabled = false;
 					}
 				}
 			}
