@@ -608,7 +608,7 @@ namespace ObroVik.PP {
 					}
 				}
 				finally {
-					ObroVik.Extensions.WindowsAPI.APILockWindowUpdate((System.IntPtr)0);
+					ObroVik.Extensions.WindowsAPI.APILockWindowUpdate(System.IntPtr.Zero);
 				}
 			}
 		}
@@ -656,8 +656,8 @@ namespace ObroVik.PP {
 		internal override void DrawBorder() {
 			if (this.BorderSize > 0) {
 				switch(this.fHostVersion) {
-					case 9:
-					case 10:
+					case (int)OBDELIXPowerPointVersion.v2000:
+					case (int)OBDELIXPowerPointVersion.v2002:
 						this.fTheme.DrawFrameAPI(
 							this.ObdelixHandle, 
 							this.BorderSize, 
@@ -666,9 +666,9 @@ namespace ObroVik.PP {
 							this.BorderSides); 
 						break;
 
-					case 11:
-					case 12:
-					case 14:
+					case (int)OBDELIXPowerPointVersion.v2003:
+					case (int)OBDELIXPowerPointVersion.v2007:
+					case (int)OBDELIXPowerPointVersion.v2010:
         		this.fTheme.DrawFrameAPI(
 							this.ObdelixHandle, 
 							this.BorderSize, 

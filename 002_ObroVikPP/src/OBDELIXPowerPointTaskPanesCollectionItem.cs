@@ -226,7 +226,7 @@ namespace ObroVik.PP
                 {
                     // Below version 14 the first cached instance is returned, whatever window is
                     // active.
-                    if (PowerPointVersion < 14)
+                    if (PowerPointVersion < (int)OBDELIXPowerPointVersion.v2010)
                     {
                         if (this.taskPaneInstances.Count > 0)
                             return this.taskPaneInstances[0];

@@ -148,7 +148,7 @@ namespace ObroVik.PP {
 		/// PowerPointApplication stays null and DoAddinInitialize stops early.
 		/// </summary>
 		private void CreatePowerPointApplicationWrapper() {
-			if (this.AddinModuleWrapper.HostType == 8) {
+			if (this.AddinModuleWrapper.HostType == (int)OBDELIXOfficeHostApp.ohaPowerPoint) {
 				Log.AddMessage("CreatePowerPointApplicationWrapper");
 				this._powerPointApplication = new PowerPointApplicationWrapper(this.AddinModuleWrapper.HostApplication);
 			}
