@@ -136,9 +136,9 @@ namespace ObroVik.PP
             {
                 using (PowerPointContextArgs ContextArguments = new PowerPointContextArgs(this.FormsManager))
                 {
-                    OBDELIXPowerPointTaskPane item = this.FindForm(ContextArguments.HostHandle);
-                    if (item != null)
-                        item.MarkHiddenByDeveloper(false);
+                    OBDELIXPowerPointTaskPane form = this.FindForm(ContextArguments.HostHandle);
+                    if (form != null)
+                        form.MarkHiddenByDeveloper(false);
                     FormsManager.ShowForm(this, ContextArguments);
                 }
 
@@ -166,16 +166,16 @@ namespace ObroVik.PP
 		{
             IntPtr handle = WindowsAPI.GetActiveWindow(this.FormsManager.WindowClassName);
 
-            foreach (OBDELIXPowerPointTaskPane item in TaskPaneInstances)
+            foreach (OBDELIXPowerPointTaskPane form in TaskPaneInstances)
             {
                 // Active needs Visible as well, so a pane that is active but hidden is never
                 // returned.
-                if ((EmbeddedFormState == EmbeddedFormStates.Visible && item.Visible) ||
-                    (EmbeddedFormState == EmbeddedFormStates.Active && item.Visible && item.Active))
+                if ((EmbeddedFormState == EmbeddedFormStates.Visible && form.Visible) ||
+                    (EmbeddedFormState == EmbeddedFormStates.Active && form.Visible && form.Active))
                 {
-                    if (handle == item.Handle || handle == item.CurrentPowerPointWindowHandle)
+                    if (handle == form.Handle || handle == form.CurrentPowerPointWindowHandle)
                     {
-                        return item;
+                        return form;
                     }
                 }
             }
@@ -254,13 +254,13 @@ namespace ObroVik.PP
                         }
                     }
 
-                    foreach (OBDELIXPowerPointTaskPane item in this.taskPaneInstances)
+                    foreach (OBDELIXPowerPointTaskPane form in this.taskPaneInstances)
                     {
                         // An instance matches if the handle is either its own window or the
                         // PowerPoint window it is embedded in.
-                        if (handle == item.Handle || handle == item.CurrentPowerPointWindowHandle)
+                        if (handle == form.Handle || handle == form.CurrentPowerPointWindowHandle)
                         {
-                            return item;
+                            return form;
                         }
                     }
                     return null;
