@@ -545,8 +545,7 @@ Module writermodule
 
               Dim sharechck As String = commonmodule.xmlelem.ChildNodes.Item(i).SelectSingleNode("sharedtype").InnerText
 
-              ' Any sharedtype node marks the document as shared, whatever its text.
-              commonmodule.documentsharetype = True
+              commonmodule.documentsharetype = CBool(sharechck)
 
             End If
 

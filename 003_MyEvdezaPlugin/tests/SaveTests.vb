@@ -169,6 +169,25 @@ Public Class SaveTests
     End Sub
 
     <Fact>
+    Public Sub ResolvingTheWordMergeCopyUploadsItAndLeavesTheOwnDocumentUnshared()
+        Dim seeded = Path.Combine(RunFolder, "Merged.txt")
+        File.WriteAllText(seeded, "server 1.0")
+        Dim id = SeedServer("--doc", TestUser & ":folder:zw:" & seeded)(0).Split(" "c)(1)
+        Dim host = StartSignedIn("word")
+        OpenFromEvdeza(host, id)
+        File.WriteAllText(Path.Combine(ServerDoc(id), "1.1"), "server 1.1")
+        Edit(host, "local edit")
+        Answer("Buttonmerge")
+        ClickControl(RibbonButton(host, Res.ribbon_save))
+        Edit(host, "merged")
+
+        ClickControl(RibbonButton(host, "Resolve Conflict"))
+
+        Assert.Equal("merged", File.ReadAllText(Path.Combine(ServerDoc(id), "1.2")))
+        Assert.Equal("False", MapEntry("word", id)("sharedtype").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub TheConflictButtonDropsTheNewerVersionMarkAndSaves()
         Dim id = Seed("Marked.xlsx", "first")
         Dim host = StartSignedIn("excel")
